@@ -1,0 +1,9 @@
+Namespace Arguments
+''' <summary>
+''' The argument is untyped, so implementers must check its type before use.
+''' </summary>
+Public Interface IOverrideValue
+    Sub OverrideValue(ByVal i As Object)
+
+End Interface
+End Namespace

@@ -1,0 +1,12 @@
+Namespace Interfaces
+''' <summary>
+''' AlertPriority reuses the mail priority enumeration with the members Normal, Low and High.
+''' </summary>
+Public Interface IAlert
+
+    Property AlertSourceID As String
+    Property AlertTitle As String
+    Property AlertPriority As System.Net.Mail.MailPriority
+End Interface
+
+End Namespace

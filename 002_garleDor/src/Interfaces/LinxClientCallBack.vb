@@ -1,0 +1,23 @@
+Imports garleDor.Abstracts
+Imports garleDor.Response
+Imports System.ServiceModel
+
+
+Namespace Interfaces
+    ''' <summary>
+    ''' SessionMode.Required means WCF rejects this contract on any binding that cannot carry
+    ''' sessions.
+    ''' </summary>
+    <ServiceContract(SessionMode:=SessionMode.Required)>
+    Public Interface LinxClientCallBack
+        ''' <remarks>To be implemented by the client to accept server side callback</remarks>
+        <OperationContract()>
+        Sub Send_OrderCancelledEvent(e As GenericResponse(Of OrderList))
+
+        <OperationContract()>
+        Sub Send_OrderRejectedEvent(e As GenericResponse(Of OrderList))
+
+        <OperationContract()>
+        Sub Send_OrderPlacedEvent(e As GenericResponse(Of OrderList))
+    End Interface
+End Namespace
