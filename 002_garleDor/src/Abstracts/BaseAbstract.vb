@@ -80,7 +80,7 @@ Public Class BaseAbstract : Inherits SuperBaseAbstract
     <Display(AutoGenerateField:=False)>
     <Attributes.ShowDatabaseField()>
     <Attributes.SQLDataTypeDescription(DataType:=SqlDbType.NVarChar, Size:="36", PrimaryKey:=True, IsNullAble:=False)>
-    Public Property ItemGUID As String
+    Public Property ItemGUID As String Implements ISubscribe.ItemGUID
         Get
             ' In VB a String compared to Nothing is also true for "", so an empty value gets a
             ' GUID as well. The default GUID text is 36 characters (32 hex digits and 4 hyphens),

@@ -325,7 +325,7 @@ Public Class CommonShared
     ''' <summary>
     ''' A selector matched by no case returns 0.
     ''' </summary>
-    Public Shared Function GetPrice(ByVal o As ODOOHHH_MongoDB.OrderList, ByVal orderPriceType As EnumOrderPriceType) As Decimal
+    Public Shared Function GetPrice(ByVal o As OrderList, ByVal orderPriceType As EnumOrderPriceType) As Decimal
         Select Case orderPriceType
             Case EnumOrderPriceType.Limit_Price
                 Return o.limitPrice
@@ -337,7 +337,7 @@ Public Class CommonShared
     ''' <summary>
     ''' A selector matched by no case returns the default Date.
     ''' </summary>
-    Public Shared Function GetOrderTime(ByVal o As ODOOHHH_MongoDB.OrderList, ByVal orderTime As EnumOrderTimeSelector) As Date
+    Public Shared Function GetOrderTime(ByVal o As OrderList, ByVal orderTime As EnumOrderTimeSelector) As Date
         Select Case orderTime
             Case EnumOrderTimeSelector.PlacedTime
                 Return o.orderPlacedTime

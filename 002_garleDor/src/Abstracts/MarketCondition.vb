@@ -1618,10 +1618,10 @@ Public NotInheritable Class MarketCondition
 
     Public Sub LoadStrategyLink(ByVal OnlyIfRequired As Boolean)
         If ConditionType = EnumConditionTypes.Strategy_Link AndAlso StrategyLinkLocation <> Nothing Then
-            If OD.Exist(StrategyLinkLocation) Then
-                If Not StrategyLinkModified = OD.Strategies(StrategyLinkLocation).StrategyLinkModified Then
-                    TransferStrategyLinkInMemory(CType(OD.Strategies(StrategyLinkLocation).Copy, MarketCondition))
-                    OD.Strategies(StrategyLinkLocation).StrategyLinkModified = StrategyLinkModified
+            If Global.A.StrategyCache.Exist(StrategyLinkLocation) Then
+                If Not StrategyLinkModified = Global.A.StrategyCache.Strategies(StrategyLinkLocation).StrategyLinkModified Then
+                    TransferStrategyLinkInMemory(CType(Global.A.StrategyCache.Strategies(StrategyLinkLocation).Copy, MarketCondition))
+                    Global.A.StrategyCache.Strategies(StrategyLinkLocation).StrategyLinkModified = StrategyLinkModified
                 End If
             ElseIf IO.File.Exists(StrategyLinkLocation) Then
                 Dim LastModifiedRequirement As Boolean = True
@@ -1634,7 +1634,7 @@ Public NotInheritable Class MarketCondition
                         mx.LoadFromXMLPart(IO.File.ReadAllText(StrategyLinkLocation))
                         mx.StrategyLinkModified = Now
                         TransferStrategyLinkInMemory(CType(mx.Copy, MarketCondition))
-                        OD.Strategies(StrategyLinkLocation) = CType(mx.Copy, MarketCondition)
+                        Global.A.StrategyCache.Strategies(StrategyLinkLocation) = CType(mx.Copy, MarketCondition)
                         StrategyLinkModified = mx.StrategyLinkModified
                         UpdateStrategyLinkModifed()
                     Catch
@@ -1678,8 +1678,8 @@ Public NotInheritable Class MarketCondition
                 IO.File.Delete(Source.StrategyLinkLocation)
             End If
             IO.File.WriteAllText(Source.StrategyLinkLocation, m.Save.ToString)
-            OD.Strategies(Source.StrategyLinkLocation) = CType(m.Copy(), MarketCondition)
-            OD.Strategies(Source.StrategyLinkLocation).StrategyLinkModified = m.StrategyLinkModified
+            Global.A.StrategyCache.Strategies(Source.StrategyLinkLocation) = CType(m.Copy(), MarketCondition)
+            Global.A.StrategyCache.Strategies(Source.StrategyLinkLocation).StrategyLinkModified = m.StrategyLinkModified
             Return True
         Catch ex As Exception
 
@@ -2012,6 +2012,14 @@ Public NotInheritable Class MarketCondition
         Last_Signal_is_Buy = 7
         Last_Signal_is_Sell = 8
         Last_Signal_is_Any = 10
+    End Enum
+
+    ''' <summary>
+    ''' Attributes of signal conditions that name no time type.
+    ''' </summary>
+    Public Enum EnumSignalTypes As Integer
+        Data_Mining_Type = 11
+        Box_Open_or_Close_Type = 12
     End Enum
 
     Public Enum EnumTimeZoneType As Integer

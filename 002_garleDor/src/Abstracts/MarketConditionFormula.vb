@@ -85,12 +85,12 @@ Namespace Abstracts
         ''' Replaces the contents with copies. CopyToCollection appends copies without clearing the
         ''' target.
         ''' </summary>
-        Public Sub CloneCollection(e As Collections.ObjectModel.ObservableCollection(Of Addin.InputAndAddinReference))
+        Public Sub CloneCollection(e As System.Collections.ObjectModel.ObservableCollection(Of Addin.InputAndAddinReference))
             Items.Clear()
             e.ToList.ForEach(Sub(s) Items.Add(s.Copy))
         End Sub
 
-        Public Sub CopyToCollection(e As Collections.ObjectModel.ObservableCollection(Of Addin.InputAndAddinReference))
+        Public Sub CopyToCollection(e As System.Collections.ObjectModel.ObservableCollection(Of Addin.InputAndAddinReference))
             Items.ToList.ForEach(Sub(s) e.Add(s.Copy))
         End Sub
 

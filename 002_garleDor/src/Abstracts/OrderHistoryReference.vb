@@ -50,7 +50,7 @@ Namespace Abstracts
         ''' Two references match on order ID and account ID alone; fills, prices and status are not
         ''' compared.
         ''' </summary>
-        Public Function IsTheSame(ByVal e As OrderHistoryReference) As Boolean
+        Public Overloads Function IsTheSame(ByVal e As OrderHistoryReference) As Boolean
             Return CommonShared.StringEquals(e.orderId, Me.orderId) AndAlso CommonShared.StringEquals(e.accountID, Me.accountID)
         End Function
         ''' <summary>

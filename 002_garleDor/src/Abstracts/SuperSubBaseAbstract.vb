@@ -612,9 +612,9 @@ Public Class SuperSubBaseAbstract
                             ' is 60 seconds, at 10,000,000 ticks per second.
                             v = TimeSpan.FromTicks(CLng(v))
                         Case "Color"
-                            v = Global.SerializationExtensions.ColorSerialization.FromSerialize(New System.Windows.Media.Color(), CStr(v))
+                            v = Extensions.ColorHelper.FromSerialize(New System.Windows.Media.Color(), CStr(v))
                         Case "Pen"
-                            v = Global.SerializationExtensions.PenSerialization.FromSerialize(New System.Windows.Media.Pen(), CStr(v))
+                            v = Extensions.PenHelper.FromSerialize(New System.Windows.Media.Pen(), CStr(v))
                         Case "DateTime"
                             If String.IsNullOrEmpty(CStr(v)) Then
                                 v = Nothing
@@ -842,10 +842,10 @@ Public Class SuperSubBaseAbstract
 
                             Select Case pInfo.PropertyType.Name
                                 Case "Color"
-                                    st = Global.SerializationExtensions.ColorSerialization.Serialize(CType(pInfo.GetValue(o, Nothing), System.Windows.Media.Color))
+                                    st = Extensions.ColorHelper.Serialize(CType(pInfo.GetValue(o, Nothing), System.Windows.Media.Color))
 
                                 Case "Pen"
-                                    st = Global.SerializationExtensions.PenSerialization.Serialize(CType(pInfo.GetValue(o, Nothing), System.Windows.Media.Pen))
+                                    st = Extensions.PenHelper.Serialize(CType(pInfo.GetValue(o, Nothing), System.Windows.Media.Pen))
                                 Case "TimeSpan"
                                     st = CType(pInfo.GetValue(o, Nothing), System.TimeSpan).Ticks.ToString()
                                 Case "DateTime"

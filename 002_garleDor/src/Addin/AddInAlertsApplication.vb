@@ -60,56 +60,56 @@ Public Class AddInDataApplication
         Return CType(Master.Applications.Data, IAddInDataApplicationInterface)
     End Function
 #Region " Quote "
-    Public Function QuoteDJI() As Abstracts.Quote
+    Public Function QuoteDJI() As Abstracts.Quote Implements IAddInDataApplicationInterface.QuoteDJI
         Return DataInterface.QuoteDJI()
     End Function
 
-    Public Function QuoteNasdaq() As Abstracts.Quote
+    Public Function QuoteNasdaq() As Abstracts.Quote Implements IAddInDataApplicationInterface.QuoteNasdaq
         Return DataInterface.QuoteNasdaq()
     End Function
 
-    Public Function QuoteSP500() As Abstracts.Quote
+    Public Function QuoteSP500() As Abstracts.Quote Implements IAddInDataApplicationInterface.QuoteSP500
         Return DataInterface.QuoteSP500()
     End Function
 
-    Public Function Quote(ByVal Symbol As String) As Abstracts.Quote
+    Public Function Quote(ByVal Symbol As String) As Abstracts.Quote Implements IAddInDataApplicationInterface.Quote
         Return DataInterface.Quote(Symbol)
     End Function
 
 #End Region
 
 #Region " Flushing "
-    Public Sub RemoveAllChartsFromDirectoryCache()
+    Public Sub RemoveAllChartsFromDirectoryCache() Implements IAddInDataApplicationInterface.RemoveAllChartsFromDirectoryCache
         DataInterface.RemoveAllChartsFromDirectoryCache()
     End Sub
 
-    Public Sub FlushAllQuotes()
+    Public Sub FlushAllQuotes() Implements IAddInDataApplicationInterface.FlushAllQuotes
         DataInterface.FlushAllQuotes()
     End Sub
 
-    Public Sub FlushQuote(ByVal Symbol As String)
+    Public Sub FlushQuote(ByVal Symbol As String) Implements IAddInDataApplicationInterface.FlushQuote
         DataInterface.FlushQuote(Symbol)
     End Sub
 
-    Public Sub FlushAllCharts()
+    Public Sub FlushAllCharts() Implements IAddInDataApplicationInterface.FlushAllCharts
         DataInterface.FlushAllCharts()
     End Sub
 
-    Public Sub FlushChartsBySymbol(ByVal Symbol As String)
+    Public Sub FlushChartsBySymbol(ByVal Symbol As String) Implements IAddInDataApplicationInterface.FlushChartsBySymbol
         DataInterface.FlushChartsBySymbol(Symbol)
     End Sub
 
-    Public Function QuoteByOwner(ByVal Symbol As String, ByVal OwnerKey As String) As Abstracts.Quote
+    Public Function QuoteByOwner(ByVal Symbol As String, ByVal OwnerKey As String) As Abstracts.Quote Implements IAddInDataApplicationInterface.QuoteByOwner
         Return DataInterface.QuoteByOwner(Symbol, OwnerKey)
     End Function
 #End Region
 
 #Region " Historical Chart / OHLC "
-    Public Function GetOHLCSummary(ByVal Symbol As String, ByVal e As Date) As Data.HistoricalDataPoint
+    Public Function GetOHLCSummary(ByVal Symbol As String, ByVal e As Date) As Data.HistoricalDataPoint Implements IAddInDataApplicationInterface.GetOHLCSummary
         Return DataInterface.GetOHLCSummary(Symbol, e)
     End Function
 
-    Public Function OHLC(ByVal e As InputIndicatorBase) As Data.HistoricalDataPointChain
+    Public Function OHLC(ByVal e As InputIndicatorBase) As Data.HistoricalDataPointChain Implements IAddInDataApplicationInterface.OHLC
         Return DataInterface.OHLC(e)
     End Function
 
@@ -117,21 +117,21 @@ Public Class AddInDataApplication
     ''' overloaded
     ''' </summary>
     ''' <remarks>here is the trigger overload</remarks>
-    Public Function OHLC(ByVal e As TriggerInput) As Data.HistoricalDataPointChain
+    Public Function OHLC(ByVal e As TriggerInput) As Data.HistoricalDataPointChain Implements IAddInDataApplicationInterface.OHLC
         Return DataInterface.OHLC(e)
     End Function
 
     ''' <summary>
     ''' for a particular day.
     ''' </summary>
-    Public Function OHLC(ByVal Symbol As String, ByVal t As Data.HistQuoteDataBaseRequest.EnumBarInterval, ByVal Day As Date) As Data.HistoricalDataPointChain
+    Public Function OHLC(ByVal Symbol As String, ByVal t As Data.HistQuoteDataBaseRequest.EnumBarInterval, ByVal Day As Date) As Data.HistoricalDataPointChain Implements IAddInDataApplicationInterface.OHLC
         Return DataInterface.OHLC(Symbol, t, Day)
     End Function
 
     ''' <summary>
     ''' retrieves data for a timespan
     ''' </summary>
-    Public Function OHLC(ByVal Symbol As String, ByVal t As Data.HistQuoteDataBaseRequest.EnumBarInterval, ByVal s As Data.HistQuoteDataBaseRequest.EnumBarTimeSpan) As Data.HistoricalDataPointChain
+    Public Function OHLC(ByVal Symbol As String, ByVal t As Data.HistQuoteDataBaseRequest.EnumBarInterval, ByVal s As Data.HistQuoteDataBaseRequest.EnumBarTimeSpan) As Data.HistoricalDataPointChain Implements IAddInDataApplicationInterface.OHLC
         Return DataInterface.OHLC(Symbol, t, s)
     End Function
 #End Region
@@ -188,10 +188,7 @@ Public Class AddInDataApplication
         Return DataInterface.GetLastFullTradingDays(Symbol, t, NumberOfDays, Ending)
     End Function
 
-    ''' <summary>
-    ''' Not part of IAddInDataApplicationInterface; it is reachable only through this class.
-    ''' </summary>
-    Public Function GetLastFullTradingDaysMerged(ByVal Symbol As String, ByVal t As Data.HistQuoteDataBaseRequest.EnumBarInterval, ByVal NumberOfDays As Integer, ByVal Ending As Date, ByVal AvoidWeekends As Boolean) As Data.HistoricalDataPointChain
+    Public Function GetLastFullTradingDaysMerged(ByVal Symbol As String, ByVal t As Data.HistQuoteDataBaseRequest.EnumBarInterval, ByVal NumberOfDays As Integer, ByVal Ending As Date, ByVal AvoidWeekends As Boolean) As Data.HistoricalDataPointChain Implements IAddInDataApplicationInterface.GetLastFullTradingDaysMerged
         Return DataInterface.GetLastFullTradingDaysMerged(Symbol, t, NumberOfDays, Ending, AvoidWeekends)
     End Function
 

@@ -50,7 +50,7 @@ Namespace Addin
     ''' <summary>
     ''' No-op by default; derived windows override it to build their UI.
     ''' </summary>
-    Public Overridable Sub StartUpUI()
+    Public Overridable Sub StartUpUI() Implements IgarleDorAddin.StartUpUI
     End Sub
 #End Region
 End Class

@@ -15,7 +15,7 @@ Public Class AddInPlatformWindow
     ''' Provides the connection to the workspace the combined data and layout storage enviornment of garleDor.
     ''' </summary>
     ''' <remarks></remarks>
-    Public Property garleDor As AddInConnection
+    Public Property garleDor As AddInConnection Implements Interfaces.IAddInPlatformWindow.garleDor
     Public Overridable ReadOnly Property AddinInfo As AddinClassInfo Implements Interfaces.IgarleDorAddin.AddinInfo
         Get
             ' Returns a fresh empty info object on every call unless overridden.
@@ -29,7 +29,7 @@ Public Class AddInPlatformWindow
             Return CType(AddinBase.GetDefaultIcon, ImageSource)
         End Get
     End Property
-    Public Overridable ReadOnly Property WindowSetup As Abstracts.WindowsSetup
+    Public Overridable ReadOnly Property WindowSetup As Abstracts.WindowsSetup Implements Interfaces.IAddInPlatformWindow.WindowSetup
         Get
             Return New Abstracts.WindowsSetup
         End Get
@@ -39,10 +39,10 @@ Public Class AddInPlatformWindow
     ''' Does nothing by default. Override it together with SaveLayout so the window restores what it
     ''' stored.
     ''' </summary>
-    Public Overridable Sub LoadLayout(ByVal e As Xml.Linq.XElement)
+    Public Overridable Sub LoadLayout(ByVal e As Xml.Linq.XElement) Implements Interfaces.IAddInPlatformWindow.LoadLayout
     End Sub
 
-    Public Overridable Sub SaveLayout(ByVal e As Xml.Linq.XElement)
+    Public Overridable Sub SaveLayout(ByVal e As Xml.Linq.XElement) Implements Interfaces.IAddInPlatformWindow.SaveLayout
     End Sub
 
 #Region "IDisposable Support"

@@ -64,6 +64,19 @@ Public MustInherit Class AddinBase
         End Get
     End Property
 
+    ''' <summary>
+    ''' An add-in holds nothing to dispose of, so it never reports disposed.
+    ''' </summary>
+    Public Function IsDisposed() As Boolean Implements Interfaces.IgarleDorAddin.IsDisposed
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' Empty by default; an add-in with a user interface overrides it.
+    ''' </summary>
+    Public Overridable Sub StartUpUI() Implements Interfaces.IgarleDorAddin.StartUpUI
+    End Sub
+
   
 End Class
 

@@ -18,14 +18,14 @@ Namespace Addin
         Implements IAddInCharUIProvider
 
 #Region "Addin"
-        Public Overridable ReadOnly Property AddinInfo As Addin.AddinClassInfo
+        Public Overridable ReadOnly Property AddinInfo As Addin.AddinClassInfo Implements IgarleDorAddin.AddinInfo
             Get
                 ' A new instance is built on every read, so changes made to a returned
                 ' AddinClassInfo are not kept.
                 Return New Addin.AddinClassInfo
             End Get
         End Property
-        Public Overridable ReadOnly Property Icon As ImageSource
+        Public Overridable ReadOnly Property Icon As ImageSource Implements IgarleDorAddin.Icon
             Get
                 ' CType throws InvalidCastException if the default icon is not an ImageSource.
                 Return CType(AddinBase.GetDefaultIcon(), ImageSource)
@@ -38,7 +38,7 @@ Namespace Addin
         ''' The ion desk.
         ''' </value>
         ''' <remarks>Taken from garleDor</remarks>
-        Public Property garleDor As AddInConnection
+        Public Property garleDor As AddInConnection Implements IAddInCharUIProvider.garleDor
 #End Region
 #Region "Window Setup"
         ''' <summary>
@@ -48,7 +48,7 @@ Namespace Addin
         ''' The setup for windows.
         ''' </value>
         ''' <remarks>Abstracted from ionWindow</remarks>
-        Public Overridable ReadOnly Property WindowSetup As Abstracts.WindowsSetup
+        Public Overridable ReadOnly Property WindowSetup As Abstracts.WindowsSetup Implements IAddInCharUIProvider.WindowSetup
             Get
                 ' Like AddinInfo, each read returns a fresh setup, so callers should keep their
                 ' own reference if they change it.
@@ -62,14 +62,14 @@ Namespace Addin
         ''' </summary>
         ''' <param name="e">The <see cref="XElement"/> instance containing the event data.</param>
         ''' <remarks></remarks>
-        Public Overridable Sub LoadLayout(e As XElement)
+        Public Overridable Sub LoadLayout(e As XElement) Implements IAddInCharUIProvider.LoadLayout
 
         End Sub
         ''' <summary>
         ''' Saves the layout.
         ''' </summary>
         ''' <remarks></remarks>
-        Public Overridable Sub SaveLayout(e As XElement)
+        Public Overridable Sub SaveLayout(e As XElement) Implements IAddInCharUIProvider.SaveLayout
 
         End Sub
 
@@ -91,12 +91,12 @@ Namespace Addin
             ' flag accurate.
             Me.disposedValue = True
         End Sub
-        Public Sub Dispose()
+        Public Sub Dispose() Implements IDisposable.Dispose
             Dispose(True)
             ' This stops a finalizer declared by a subclass from running after explicit disposal.
             GC.SuppressFinalize(Me)
         End Sub
-        Public Function IsDisposed() As Boolean
+        Public Function IsDisposed() As Boolean Implements IgarleDorAddin.IsDisposed
             ' This reports only whether Dispose has run. It does not check whether any resources
             ' were actually released.
             Return disposedValue
@@ -107,7 +107,7 @@ Namespace Addin
         ''' Starts up the UI.
         ''' </summary>
         ''' <remarks></remarks>
-        Public Overridable Sub StartUpUI()
+        Public Overridable Sub StartUpUI() Implements IgarleDorAddin.StartUpUI
 
         End Sub
     End Class

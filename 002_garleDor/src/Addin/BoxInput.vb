@@ -171,6 +171,7 @@ Public Class BoxInput
         End Set
     End Property
     Private InnerDynamicSettings As New Dictionary(Of String, String)
+    Private InnerBindingSource As Data.GenericSettingsBindingSource
 
     <Attributes.HideFormMember()>
     Public ReadOnly Property MappedProperties As New List(Of PropertyMappingReference)

@@ -4,6 +4,8 @@ Namespace Arguments
 ''' </summary>
 Public Interface IOverrideValue
     Sub OverrideValue(ByVal i As Object)
+    Property PropertyName As String
+    Property Value As Object
 
 End Interface
 End Namespace

@@ -11,7 +11,7 @@ Public Class SQLDataTypeDescriptionAttribute
 
     Public Property IsNullAble As Boolean = True
 
-    Public Property DataType As Data.SqlDbType
+    Public Property DataType As System.Data.SqlDbType
 
     Public Property PrimaryKey As Boolean
 

@@ -24,7 +24,7 @@ Namespace Collections
             Me.Clear()
             Try
                 If e.Elements("Items") IsNot Nothing Then
-                    For Each item In e.Elements("Items").Elements
+                    For Each item As XElement In e.Elements("Items").Elements
                         ' Duplicate names keep the last value. A missing Name or Value attribute
                         ' ends loading at that item; items read before it stay.
                         Me.Item(item.Attribute("Name").Value) = item.Attribute("Value").Value

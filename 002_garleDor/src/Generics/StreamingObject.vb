@@ -77,9 +77,9 @@ Public Class StreamingObject(Of T As SuperBaseAbstract)
                 If currentItem.GetType.IsEnum Then
                     attValue = CInt(currentItem)
                 ElseIf currentItem.GetType Is GetType(Windows.Media.Color) Then
-                    attValue = Global.A.PD.Serialize(CType(currentItem, Windows.Media.Color))
+                    attValue = Extensions.ColorHelper.Serialize(CType(currentItem, Windows.Media.Color))
                 ElseIf currentItem.GetType Is GetType(Windows.Media.Pen) Then
-                    attValue = Global.A.QD.Serialize(CType(currentItem, Windows.Media.Pen))
+                    attValue = Extensions.PenHelper.Serialize(CType(currentItem, Windows.Media.Pen))
                 ElseIf currentItem.GetType Is GetType(TimeSpan) Then
                     attValue = CType(currentItem, TimeSpan).Ticks
                 Else

@@ -1,5 +1,6 @@
 Imports System.ServiceModel
 Imports garleDor.Abstracts
+Imports garleDor.Arguments
 Imports garleDor.Response
 Imports garleDor.Utility
 

@@ -102,7 +102,7 @@ Namespace Provider
 
         Public MustOverride ReadOnly Property Authentication As AuthenticationInfo
         Public MustOverride ReadOnly Property AddinInfo As AddinClassInfo Implements IAddinClassInfo.AddinInfo
-        Public MustOverride ReadOnly Property Icon16 As ImageSource Implements IAddinClassInfo.Icon16
+        Public MustOverride ReadOnly Property Icon16 As ImageSource
 
         ''' <summary>
         ''' Every concrete provider must supply its list of service mappings here.

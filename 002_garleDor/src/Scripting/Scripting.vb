@@ -114,7 +114,7 @@ Namespace Scripting
                 e.Errors.Add("Empty Code Part")
                 Return e
             End If
-            If e.CodeType = ScriptBase.EnumScriptingCodeType.None Then
+            If e.CodeType = ScriptBase.EnumScriptingCodeType.[Select] Then
                 e.HasSyntaxErrors = True
                 e.Errors.Add("No scripting language set.")
                 Return e

@@ -1,0 +1,21 @@
+Imports System.CodeDom.Compiler
+Imports garleDor.Scripting
+Namespace Global.A
+    ''' <summary>
+    ''' Compiles script source with the CodeDom provider of its language.
+    ''' </summary>
+    Friend NotInheritable Class RD
+
+        Public Function CompileAssemblyFromSource(ByVal t As ScriptBase.EnumScriptingCodeType,
+                                                  ByVal ProviderOptions As Dictionary(Of String, String),
+                                                  ByVal p As CompilerParameters,
+                                                  ByVal code As String) As CompilerResults
+            Using provider As CodeDomProvider = If(t = ScriptBase.EnumScriptingCodeType.VB,
+                CType(New Microsoft.VisualBasic.VBCodeProvider(ProviderOptions), CodeDomProvider),
+                New Microsoft.CSharp.CSharpCodeProvider(ProviderOptions))
+                Return provider.CompileAssemblyFromSource(p, code)
+            End Using
+        End Function
+
+    End Class
+End Namespace
