@@ -216,10 +216,10 @@ Public Class Form1
 
     Private Sub btnGetHistoricalData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGetHistoricalData.Click
         'GetData
-        Dim quotedata = LinxClient1.Data.OHLC("AAPL", HistQuoteDataBaseRequest.EnumBarInterval.Minute5, Now)
+        Dim quotedata = LinxClient1.Data.OHLC("AAPL", HistQuoteDataBaseRequest.EnumBarInterval._5_Minute, Now)
         ' Builds yesterday at 9:30 AM by joining strings. CDate then parses the result with the
         ' current culture's date format.
-        Dim quotedata2 = LinxClient1.Data.OHLC("AAPL", HistQuoteDataBaseRequest.EnumBarInterval.Minute5, CDate(Now.AddDays(-1).ToShortDateString + " 9:30:00 AM"))
+        Dim quotedata2 = LinxClient1.Data.OHLC("AAPL", HistQuoteDataBaseRequest.EnumBarInterval._5_Minute, CDate(Now.AddDays(-1).ToShortDateString + " 9:30:00 AM"))
         ' The Count > 17 test keeps the Skip counts below at zero or more. With 78 bars, the
         ' last-17 query skips 61 and the last-4 query skips 74.
         If quotedata.IsDataReady AndAlso quotedata2.IsDataReady AndAlso quotedata.Data.Count > 17 Then
@@ -331,7 +331,7 @@ Public Class Form1
         order.ResetAllIDs()
         order.SyncOrderedQuantity()
         ' Reads the accountID and BrokerID set above, so it must stay after those assignments.
-        order.AlignAccountInfo(order.accountID, order.BrokerID)
+        order.AlignAccountInfo(New Account(order.accountID, order.BrokerID))
         Dim resp As GenericResponse(Of Order) = LinxClient1.Order.PlaceOrder(order)
     End Sub
 

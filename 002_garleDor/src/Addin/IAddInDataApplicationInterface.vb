@@ -26,12 +26,13 @@ Public Interface IAddInDataApplicationInterface
     Function GetChildStrategyOutput(e As InputBase) As Response.GenericResponse(Of OutputBase)
 
     ''' <summary>
-    ''' Three overloads: the later two add EndingFrom, and the last also AvoidWeekEnds.
+    ''' Three overloads: the later two add EndingFrom, and the last also AvoidWeekEnds. WCF needs a
+    ''' unique operation name for each, as for OHLC below.
     ''' </summary>
     <OperationContract()>
     Function GetLastFullTradingDays(ByVal Symbol As String, ByVal t As HistQuoteDataBaseRequest.EnumBarInterval, NumberOfDays As Integer) As List(Of HistoricalDataPointChain)
 
-    <OperationContract()>
+    <OperationContract(Name:="GetLastFullTradingDaysEndingFrom")>
     Function GetLastFullTradingDays(ByVal Symbol As String, ByVal t As HistQuoteDataBaseRequest.EnumBarInterval, NumberOfDays As Integer, EndingFrom As Date) As List(Of HistoricalDataPointChain)
 
     ''' <summary>
@@ -41,7 +42,7 @@ Public Interface IAddInDataApplicationInterface
     <OperationContract()>
     Function GetLastFullTradingDaysMerged(ByVal Symbol As String, ByVal t As HistQuoteDataBaseRequest.EnumBarInterval, NumberOfDays As Integer, EndingFrom As Date, AvoidWeekEnds As Boolean) As HistoricalDataPointChain
 
-    <OperationContract()>
+    <OperationContract(Name:="GetLastFullTradingDaysAvoidWeekEnds")>
     Function GetLastFullTradingDays(ByVal Symbol As String, ByVal t As HistQuoteDataBaseRequest.EnumBarInterval, NumberOfDays As Integer, EndingFrom As Date, AvoidWeekEnds As Boolean) As List(Of HistoricalDataPointChain)
 
     <OperationContract()>

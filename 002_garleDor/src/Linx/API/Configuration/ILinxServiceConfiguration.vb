@@ -158,6 +158,8 @@ Public Class LinxServiceConfigurationBase
             ' In buffered transfer mode WCF expects MaxBufferSize to equal MaxReceivedMessageSize.
             ' The defaults match, so change both together.
             tBinding.MaxReceivedMessageSize = MaxReceivedMessageSize
+            ' An object travels as its saved XML in one attribute, longer than the default quotas.
+            tBinding.ReaderQuotas = Xml.XmlDictionaryReaderQuotas.Max
         Else
             CreateBinding = New BasicHttpBinding
             Dim tBinding As BasicHttpBinding = CType(CreateBinding, BasicHttpBinding)
@@ -165,6 +167,7 @@ Public Class LinxServiceConfigurationBase
             tBinding.MaxBufferSize = MaxBufferSize
             ' Same rule as the TCP branch: keep MaxBufferSize equal to MaxReceivedMessageSize.
             tBinding.MaxReceivedMessageSize = MaxReceivedMessageSize
+            tBinding.ReaderQuotas = Xml.XmlDictionaryReaderQuotas.Max
         End If
     End Function
 
