@@ -184,6 +184,7 @@ Public NotInheritable Class Export
     Private Shared Function ExportToXML(d As DataSet, Path As String) As ExportArgument
         Dim r As New ExportArgument()
         r.Dataset = d : r.TargetFilePath = Path : r.CommandKey = ExportFormats.XML
+        r.CancelOrFailed = False
         If d Is Nothing Then Return New ExportArgument()
         ' A delete that fails is reported as the file being in use, and the export ends before
         ' anything is written.
