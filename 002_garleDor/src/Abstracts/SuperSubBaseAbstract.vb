@@ -255,7 +255,7 @@ Public Class SuperSubBaseAbstract
         ' The copy holds only what Save writes. Every other property keeps its constructor
         ' default.
         Dim s As Object = Clone()
-        CType(s, SuperBaseAbstract).Load(Save())
+        CType(s, SuperSubBaseAbstract).Load(Save())
         Return s
     End Function
 
