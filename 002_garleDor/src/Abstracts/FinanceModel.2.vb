@@ -92,7 +92,7 @@ Namespace Abstracts
 
         Public Sub SetNormalizedValue(ByVal MinVal As Decimal, ByVal MaxVal As Decimal, ByVal InputValue As Decimal)
 
-            Me.Value = MarketMath.Normalize(MinVal, MaxVal, InputValue)
+            Me.Value = MarketMath.Normalize(InputValue, MaxVal, MinVal)
 
         End Sub
 
