@@ -78,6 +78,12 @@ Namespace Abstracts
         End Enum
 
         ''' <summary>
+        ''' Used by Linx (WCF) and by loading from XML, which need a parameterless constructor.
+        ''' </summary>
+        Public Sub New()
+        End Sub
+
+        ''' <summary>
         ''' Runs the parameterless base constructor, so this gets a creation time and a Guid key.
         ''' The parameters shadow the properties, hence MyBase and Me.
         ''' </summary>
