@@ -66,7 +66,7 @@ Public NotInheritable Class StrategyUtilityOrderCancelCommands
 		MyBase.Load(e)
 		' If the attribute is missing or empty, the list keeps its current contents, which is
 		' empty on a new instance.
-		If KeyExist(e, NameOf(ListOfOrderIDsToCancel)) Then
+		If e.Attribute(NameOf(ListOfOrderIDsToCancel)) IsNot Nothing Then
 			Dim strList As String = LoadAttributeShared(e, NameOf(ListOfOrderIDsToCancel), Nothing)
 			If strList <> Nothing Then ListOfOrderIDsToCancel = strList.Split(","c).ToList
 		End If
