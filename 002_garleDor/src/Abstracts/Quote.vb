@@ -64,6 +64,15 @@ Public Class Quote
     Public Property bid As Decimal
     <Display(Name:="Ask")>
     Public Property ask As Decimal
+    ''' <summary>
+    ''' Halfway between bid and ask: the price a Mid trigger condition reads by this name.
+    ''' </summary>
+    <Display(Name:="Mid")>
+    Public ReadOnly Property mid As Decimal
+        Get
+            Return GetPriceFromPriceType(CommonShared.EnumQuotePriceType.Mid)
+        End Get
+    End Property
     <Display(Name:="Bid Size")>
     Public Property bidSize As Long
     <Display(Name:="Ask Size")>
