@@ -27,8 +27,9 @@ Public Class ModelTests
             Assert.Equal(-0.25D, t.Orders(2).VariablePriceOffset)
             t.SyncOrderSymbol()
             t.SyncOrderedQuantity()
-            t.AlignAccountInfo("00000000", "0")
-            Assert.All(t.Orders, Sub(c) Assert.Equal(("SPY", 100D, "00000000"), (c.symbol, c.orderedQuantity, c.accountID)))
+            t.AlignAccountInfo(New Account("00000000", "0"))
+            Assert.Equal(("00000000", "0"), (t.accountID, t.BrokerID))
+            Assert.All(t.Orders, Sub(c) Assert.Equal(("SPY", 100D), (c.symbol, c.orderedQuantity)))
         Finally
             IO.File.Delete(file)
         End Try

@@ -80,17 +80,6 @@ Public Class Order
         Next
     End Sub
 
-    ''' <summary>
-    ''' Gives the account and broker to the order and to its child orders.
-    ''' </summary>
-    Public Overloads Sub AlignAccountInfo(ByVal iaccountID As String, ByVal iBrokerID As String)
-        accountID = iaccountID
-        BrokerID = iBrokerID
-        For Each o In Orders
-            o.AlignAccountInfo(iaccountID, iBrokerID)
-        Next
-    End Sub
-
     Public Overrides Sub ResetAllIDs()
         MyBase.ResetAllIDs()
         For Each o In Orders
