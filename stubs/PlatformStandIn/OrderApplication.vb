@@ -122,7 +122,7 @@ Public Class OrderApplication
 
     ''' <summary>
     ''' The account's positions, built from its executions: entering orders open or add to a
-    ''' position, exiting ones reduce it; each valued at the latest quote.
+    ''' position, exiting ones reduce or close it; each valued at the latest quote.
     ''' </summary>
     Public Function GetAccountPositionsPerAccountID(ByVal accountID As String) As List(Of AccountPosition) Implements IAddInOrderApplicationInterface.GetAccountPositionsPerAccountID
         Dim positions As New List(Of AccountPosition)
@@ -133,8 +133,7 @@ Public Class OrderApplication
             If e.IsEnteringTrade Then
                 If held Is Nothing Then positions.Add(p) Else held.Append(p)
             ElseIf held IsNot Nothing Then
-                held.qty -= p.qty
-                If held.qty = 0 Then positions.Remove(held)
+                If p.qty >= held.qty Then positions.Remove(held) Else held.qty -= p.qty
             End If
         Next
         positions.ForEach(Sub(p) p.RecaluteUsingCurrentQuote(Platform.GetQuote(p.Symbol)))
