@@ -96,7 +96,6 @@ Public Class Order
 
     Public Overrides Function Save() As XElement
         Dim e = MyBase.Save()
-        e.Add(New XElement(NameOf(Quote), Quote.Save))
         If Orders.Any Then e.Add(New XElement(NameOf(Orders), Orders.Select(Function(o) o.Save)))
         Return e
     End Function
@@ -104,8 +103,6 @@ Public Class Order
     Public Overrides Sub Load(ByVal e As XElement)
         MyBase.Load(e)
         If e Is Nothing Then Return
-        Dim q = GetLoadByKey(e, NameOf(Quote))
-        If q IsNot Nothing Then Quote.Load(q)
         Orders.Clear()
         Dim c = e.Element(NameOf(Orders))
         If c IsNot Nothing Then

@@ -159,6 +159,21 @@ Public Class OrderBase
         End Set
     End Property
 
+    ''' <summary>
+    ''' The quote is saved and loaded with the order.
+    ''' </summary>
+    Public Overrides Function Save() As XElement
+        Dim e = MyBase.Save()
+        e.Add(New XElement(NameOf(Quote), Quote.Save))
+        Return e
+    End Function
+
+    Public Overrides Sub Load(ByVal e As XElement)
+        MyBase.Load(e)
+        Dim q = GetLoadByKey(e, NameOf(Quote))
+        If q IsNot Nothing Then Quote.Load(q)
+    End Sub
+
     Public Function IsSoldShort() As Boolean
         Return IsSoldShort(orderAction)
     End Function
