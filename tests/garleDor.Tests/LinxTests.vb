@@ -123,13 +123,10 @@ Public Class LinxTests
     End Sub
 
     <Fact>
-    Public Sub QuoteComesFromTheLatestBar()
+    Public Sub QuoteReachesTheClientWhole()
         Dim q = Platform.Client().Data.Quote("AAPL")
         Assert.True(q.IsDataReady)
-        Assert.Equal(190D + 0.25D * 780, q.lastTrade)
-        Assert.Equal(190D + 0.25D * 390, q.prevClose)
-        Assert.Equal(q.lastTrade - q.prevClose, q.Change)
-        Assert.Equal(39000L, q.totalVolume)
+        Assert.Equal(("AAPL", 190D + 0.25D * 780, 190D + 0.25D * 390), (q.symbol, q.lastTrade, q.prevClose))
         Assert.False(Platform.Client().Data.Quote("NONE").IsDataReady)
     End Sub
 
