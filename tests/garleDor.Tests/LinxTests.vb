@@ -1,6 +1,5 @@
 Imports System.Net
 Imports System.Net.Sockets
-Imports System.ServiceModel
 Imports System.Threading
 Imports garleDor.Abstracts
 Imports garleDor.Linx.API.Configuration
@@ -15,6 +14,7 @@ Imports garleDor.Response
 Public Class PlatformFixture
     Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "garleDor-" & Guid.NewGuid.ToString("N"))
     Public ReadOnly Host As String = "127.0.0.1:" & FreePort()
+    Public ReadOnly Addresses As List(Of String)
 
     Public Sub New()
         Directory.CreateDirectory(Path.Combine(Folder, "addins"))
@@ -23,7 +23,7 @@ Public Class PlatformFixture
         File.WriteAllText(Path.Combine(Folder, "accounts.txt"), "12345678,Main account")
         File.Copy(GetType(Order).Assembly.Location, Path.Combine(Folder, "addins", "good.dll"))
         File.WriteAllText(Path.Combine(Folder, "addins", "broken.dll"), "not an assembly")
-        PlatformStandIn.Program.Host(New ServiceHostConfiguration With {.Master = New PlatformStandIn.Platform(Folder), .Host = Host})
+        Addresses = PlatformStandIn.Program.Host(New ServiceHostConfiguration With {.Master = New PlatformStandIn.Platform(Folder), .Host = Host})
     End Sub
 
     ''' <summary>
@@ -76,26 +76,10 @@ Public Class LinxTests
 
     <Fact>
     Public Sub EveryLinxServiceOpensInAServiceHost()
-        Dim c As New LinxServiceConfigurationBase With {.Host = "127.0.0.1:" & PlatformFixture.FreePort()}
-        Dim types As Type()
-        Try
-            types = GetType(garleDor.Addin.AddInDataApplication).Assembly.GetTypes()
-        Catch ex As Reflection.ReflectionTypeLoadException
-            types = ex.Types.Where(Function(t) t IsNot Nothing).ToArray ' the WPF windows do not load here
-        End Try
-        Dim services = types.Where(AddressOf LinxUtility.IsLinxServiceObject)
-        Dim hosted = 0
-        For Each t In services
-            Dim contracts = t.GetInterfaces().Where(Function(i) i.IsDefined(GetType(ServiceContractAttribute), False)).ToList
-            If contracts.Count = 0 Then Continue For
-            Dim h As New ServiceHost(t)
-            contracts.ForEach(Sub(i) h.AddServiceEndpoint(i, c.CreateBinding(), LinxUtility.GetServiceFullAddress(c, t)))
-            h.Open()
-            Assert.Equal(CommunicationState.Opened, h.State)
-            h.Abort()
-            hosted += 1
-        Next
-        Assert.Equal(7, hosted)
+        Dim c As New LinxServiceConfigurationBase With {.Host = Platform.Host}
+        Dim services = {GetType(garleDor.Addin.AddInAccountApplication), GetType(garleDor.Addin.AddInDataApplication), GetType(garleDor.Addin.AddInMessagingApplication),
+            GetType(garleDor.Addin.AddInMonitorApplication), GetType(garleDor.Addin.AddInOrderApplication), GetType(garleDor.Addin.AddInSystemInfoApplication), GetType(garleDor.Addin.AddInUIApplication)}
+        Assert.Equal(services.Select(Function(t) LinxUtility.GetServiceFullAddress(c, t)).OrderBy(Function(a) a), Platform.Addresses.OrderBy(Function(a) a))
     End Sub
 
     <Fact>
