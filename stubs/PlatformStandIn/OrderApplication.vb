@@ -126,8 +126,13 @@ Public Class OrderApplication
     ''' </summary>
     Public Function GetAccountPositionsPerAccountID(ByVal accountID As String) As List(Of AccountPosition) Implements IAddInOrderApplicationInterface.GetAccountPositionsPerAccountID
         Dim positions As New List(Of AccountPosition)
+        Dim quotes As New Dictionary(Of String, Quote)(StringComparer.OrdinalIgnoreCase)
+        Dim quoteOf = Function(symbol As String) As Quote
+                          If Not quotes.ContainsKey(symbol) Then quotes(symbol) = Platform.GetQuote(symbol)
+                          Return quotes(symbol)
+                      End Function
         For Each e In GetOrderList(accountID).Where(Function(o) o.orderStatus = OrderBase.EnumOrderStatus.EXECUTED).OrderBy(Function(o) o.orderExecutedTime)
-            Dim p As New AccountPosition(e.BrokerID, e.accountID, Platform.GetQuote(e.symbol)) With {.qty = CLng(e.filledQuantity), .PricePaid = e.executedPrice}
+            Dim p As New AccountPosition(e.BrokerID, e.accountID, quoteOf(e.symbol)) With {.qty = CLng(e.filledQuantity), .PricePaid = e.executedPrice}
             p.SetLongShort(e.IsSoldShort)
             Dim held = positions.FirstOrDefault(Function(x) x.IsTheSame(p))
             If e.IsEnteringTrade Then
@@ -136,7 +141,7 @@ Public Class OrderApplication
                 If p.qty >= held.qty Then positions.Remove(held) Else held.qty -= p.qty
             End If
         Next
-        positions.ForEach(Sub(p) p.RecaluteUsingCurrentQuote(Platform.GetQuote(p.Symbol)))
+        positions.ForEach(Sub(p) p.RecaluteUsingCurrentQuote(quoteOf(p.Symbol)))
         Return positions
     End Function
 
