@@ -63,6 +63,10 @@ Partial Public NotInheritable Class ValueBenchmarkControl
 		CType(A, ValueBenchmarkControl).propertyChangedCallback(A, B)
 	End Function
 
+	Private Sub propertyChangedCallback(A As System.Windows.DependencyObject, B As DependencyPropertyChangedEventArgs)
+		_ValueBenchmark = CType(B.NewValue, ValueBenchmark)
+	End Sub
+
 	<Bindable(True)>
 	Public Property ValueBenchmark As ValueBenchmark
 		Get
