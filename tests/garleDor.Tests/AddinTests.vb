@@ -164,6 +164,14 @@ Public Class AddinTests
         d.RateLimit = TimeSpan.FromMilliseconds(1)
         Thread.Sleep(20)
         Assert.True(d.CanExecute)
+        d.Disabled = True
+        Assert.False(d.CanExecute)
+    End Sub
+
+    <Fact>
+    Public Sub PriceLevelsTakeTheNamedPricePoint()
+        Dim levels As New PriceLevelOutput(Bars(), HistoricalDataPoint.EnumPricePointType.Highs)
+        Assert.Equal({(T0, 12D), (T0.AddMinutes(3), 15D)}, {levels.Data.First, levels.Data.Last}.Select(Function(l) (l.Date, l.Value)))
     End Sub
 
     <Fact>

@@ -61,6 +61,19 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub ExcelExportFailsOnASheetNameExcelRefuses()
+        Dim d As DataSet = TwoTables()
+        d.Tables("Orders").TableName = "Orders/Fills"
+        Dim job = Task.Run(Function() Export.ExportData(d, Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xlsx"), Export.ExportFormats.Excel))
+        ' The failure ends in a message box: it is closed once it is shown.
+        Assert.True(Threading.SpinWait.SpinUntil(Function() Windows.Forms.Application.OpenForms.Count > 0, 60000), "no message shown")
+        Dim box = Windows.Forms.Application.OpenForms(0)
+        box.Invoke(Sub() box.Close())
+        Assert.True(job.Wait(60000))
+        Assert.True(job.Result.CancelOrFailed)
+    End Sub
+
+    <Fact>
     Public Sub TableOutsideADataSetIsWrittenAndEmptyTablesOrBadPathsFail()
         Dim t As DataTable = TwoTables().Tables("Orders").Copy()
         Dim p As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".csv")

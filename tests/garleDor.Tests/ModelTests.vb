@@ -67,6 +67,21 @@ Public Class ModelTests
     End Sub
 
     <Fact>
+    Public Sub ChainIsTrimmedFromItsEndAndKnowsAFullDay()
+        Dim c As New HistoricalDataPointChain
+        Dim t0 As New Date(2020, 3, 2, 9, 30, 0)
+        For m = 0 To 9
+            c.Add(New HistoricalDataPoint(1D, 1D, 1D, 1D, 0, t0.AddMinutes(m)))
+        Next
+        Assert.False(c.IsFullTradingDay)
+        c.Truncate(2)
+        c.RemoveAt(1)
+        Assert.Equal({30, 32, 33, 34, 35, 36, 37}, c.Data.Select(Function(b) b.Date.Minute))
+        c.Add(New HistoricalDataPoint(1D, 1D, 1D, 1D, 0, t0.Date.AddHours(16)))
+        Assert.True(c.IsFullTradingDay)
+    End Sub
+
+    <Fact>
     Public Sub CandleAnalytics()
         Dim h As New HistoricalDataPoint(10D, 15D, 9D, 12D, 0, Now)
         Assert.Equal((3D, 1D, 2D, 6D, True), (h.TopTail, h.BottomTail, h.BodySize, h.FullSize, h.IsBullish))
@@ -74,6 +89,8 @@ Public Class ModelTests
         Assert.False(h.HasTopTailPercentage(0.6D, EnumOperatorTypes.Greater_Than))
         Assert.True(h.HasBottomTailPercentage(0.1D, 0.2D, EnumOperatorTypes.Between))
         Assert.Equal(12D, h.GetBarPercentage(HistoricalDataPoint.EnumCustomPercentagePricePointType.High_Low, 0.5D))
+        Dim p As New HistoricalDataPoint(11D, 13D, 8D, 10D, 0, Now)
+        Assert.Equal((6D, 5D), (h.GetTrueRange(p, HistoricalDataPoint.EnumTrueRangeType.CL_Minus_CH), h.GetTrueRange(p, HistoricalDataPoint.EnumTrueRangeType.PL_Minus_PH)))
     End Sub
 
     <Fact>
@@ -205,13 +222,17 @@ Public Class ModelTests
     <Fact>
     Public Sub PositionRecalculationRules()
         Dim s As New AccountPosition("B1", "A1", New Quote With {.symbol = "SPY"}) With {.qty = 100, .PricePaid = 10D, .longOrShort = AccountPosition.EnumLongShort.SHORT}
-        s.RecaluteUsingCurrentQuote(NewQuote("SPY", 11D, 10.9D, 11.1D))
-        Assert.Equal((-1100D, -100D, -10D, -110D), (s.marketValue, s.GainN, s.GainPCTN, s.UnrealizedGain))
+        Dim up = NewQuote("SPY", 11D, 10.9D, 11.1D)
+        up.Change = 1D
+        s.RecaluteUsingCurrentQuote(up)
+        Assert.Equal((-1100D, -100D, -10D, -110D, -100D), (s.marketValue, s.GainN, s.GainPCTN, s.UnrealizedGain, s.GainIntradayN))
         Dim l As New AccountPosition("B1", "A1", New Quote With {.symbol = "SPY"}) With {.qty = 100, .PricePaid = 10D, .longOrShort = AccountPosition.EnumLongShort.LONG}
         l.RecaluteUsingCurrentQuote(New Quote With {.lastTrade = 11D})
         Assert.Equal((0D, 0D), (l.marketValue, l.Price))
         l.RecaluteUsingCurrentQuote(New Quote With {.prevClose = 9D, .IsDataReady = True})
         Assert.Equal((900D, -100D), (l.marketValue, l.GainN))
+        l.RecaluteUsingCurrentQuote(New Quote With {.lastTrade = 712345.67D, .IsDataReady = True})
+        Assert.Equal(71234567D, l.marketValue)
     End Sub
 
     <Fact>

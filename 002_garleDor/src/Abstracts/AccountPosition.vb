@@ -630,9 +630,8 @@ Namespace Abstracts
 
 
                 Dim CBMV As Decimal = GetCostBasisMartketValue() * mult
-                ' Falls back to the previous close when there is no last trade above zero. The
-                ' price passes through Single, keeping only about seven significant digits.
-                marketValue = CalculateSignedMarketValue(System.Convert.ToSingle(If(q.lastTrade > Nothing, q.lastTrade, q.prevClose))) * mult
+                ' Falls back to the previous close when there is no last trade above zero.
+                marketValue = CalculateSignedMarketValue(If(q.lastTrade > Nothing, q.lastTrade, q.prevClose)) * mult
                 ' Exit price: the bid for LONG, the ask otherwise.
                 Dim CSell_MV As Decimal = If(longOrShort = EnumLongShort.LONG, q.bid, q.ask)
 
@@ -651,9 +650,7 @@ Namespace Abstracts
                 Unrealized_PCT_Gain = MarketMath.PercentageChange(CBMV, CSell_MV2) * mult
 
 
-                ' q.Change is valued like a price and is not multiplied by mult, so it keeps the
-                ' sign from CalculateSignedMarketValue.
-                GainIntradayN = CalculateSignedMarketValue(q.Change)
+                GainIntradayN = CalculateSignedMarketValue(q.Change) * mult
                 GainIntradayPCTN = q.ChangePCTN * mult
 
 

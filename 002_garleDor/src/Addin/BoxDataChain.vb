@@ -125,8 +125,7 @@ Public NotInheritable Class PriceLevelOutput
     ''' <param name="e"></param>
     Public Sub New(h As Data.HistoricalDataPointChain, e As Data.HistoricalDataPoint.EnumPricePointType)
         MyBase.New()
-        ' Each item takes its bar's Close, through the HistoricalDataPoint constructor.
-        Me.Data.AddRange(h.Data.Select(Function(d) New PriceLevelOutputItem(d)))
+        Me.Data.AddRange(h.Data.Select(Function(d) New PriceLevelOutputItem(d.GetPricePointValue(e), d.Date)))
     End Sub
 
     Public Overrides Function HasData() As Boolean

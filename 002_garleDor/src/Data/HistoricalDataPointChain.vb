@@ -431,7 +431,7 @@ Public NotInheritable Class HistoricalDataPointChain
         If Data.Count < 2 Then Return False
         Dim tsFirst As TimeSpan = Data.First.Date.TimeOfDay
         Dim tsLast As TimeSpan = Data.Last.Date.TimeOfDay
-        Return tsFirst.Hours <= 9 AndAlso tsLast.Hours >= 4
+        Return tsFirst.Hours <= 9 AndAlso tsLast.Hours >= 16
     End Function
 #End Region
     Public Function CanUseChart() As Boolean
@@ -454,11 +454,11 @@ Public NotInheritable Class HistoricalDataPointChain
 #Region "Standard Data Methods"
 
     Public Sub Remove(e As HistoricalDataPoint)
-        Try : Data.TryDequeue(e) : Catch ex As Exception : End Try
+        Try : _Data = New ConcurrentQueue(Of HistoricalDataPoint)(Data.Where(Function(d) d IsNot e)) : Catch ex As Exception : End Try
     End Sub
 
     Public Sub RemoveAt(index As Integer)
-        Try : Data.TryDequeue(Data(index)) : Catch ex As Exception : End Try
+        Try : Remove(Data(index)) : Catch ex As Exception : End Try
     End Sub
 #End Region
     Public Function GetSystemStateReportItem() As Abstracts.SystemStateReportItem Implements Interfaces.IReportSystemStateItem.GetSystemStateReportItem

@@ -464,9 +464,9 @@ RET:
                 Case EnumTrueRangeType.CL_Minus_PC 'Current Low - Previous Close
                     a = _Low - p.Close
                 Case EnumTrueRangeType.CL_Minus_CH 'Current Low - Current High
-                    a = _Close - _High
+                    a = _Low - _High
                 Case EnumTrueRangeType.PL_Minus_PH 'Previous Low - Previous High
-                    a = p.Close - p.High
+                    a = p.Low - p.High
                 Case EnumTrueRangeType.Current_Body_Size 'Go by the absolute value of the current close - current open
                     a = BodySize()
                 Case EnumTrueRangeType.Current_Fullsize

@@ -134,10 +134,10 @@ Namespace Provider
         ''' </summary>
         ''' <returns></returns>
         Public Function CanExecute() As Boolean
-            ' Disabled is checked only when the elapsed time has not yet passed RateLimit. Once it
-            ' has, this returns True whatever Disabled is. With RateLimit at 500 ms, 600 ms
-            ' elapsed gives True and 200 ms gives False. A stopwatch that was never started reads
-            ' 0 elapsed, so a nonzero limit blocks until Start is called.
+            ' Disabled blocks every call. With RateLimit at 500 ms, 600 ms elapsed gives True and
+            ' 200 ms gives False. A stopwatch that was never started reads 0 elapsed, so a nonzero
+            ' limit blocks until Start is called.
+            If Disabled Then Return False
             If TimeStart.Elapsed.TotalMilliseconds > RateLimit.TotalMilliseconds Then
                 Return True
             End If

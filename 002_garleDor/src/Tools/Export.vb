@@ -431,6 +431,7 @@ Public NotInheritable Class Export
             ' Waits for finalizers already queued, including those of released COM wrappers.
             GC.WaitForPendingFinalizers()
         Catch
+            e.CancelOrFailed = True
             MsgBox("There were errors while saving your file. Check your disk space and permissions then try again.", MsgBoxStyle.Exclamation)
         End Try
     End Sub
