@@ -6,12 +6,6 @@ Imports garleDor.Scripting
 
 Public Class ScriptingTests
 
-    ' CompileScript passes "/nostdlib" and a fixed list of references by bare name; Mono's mcs then
-    ' searches only the current folder, so no compile that gets past parsing succeeds here.
-    Private Const NoCompileHere As String =
-        "Mono's mcs with CompileScript's fixed /nostdlib and references: error CS0006: Metadata file `mscorlib.dll' could not be found " &
-        "(and every other listed reference; ralviVo.dll and System.Windows.Interactivity.dll are absent from this machine)"
-
     Private Shared Function NewFolder() As String
         Dim d = Path.Combine(Path.GetTempPath(), "garleDorScripting_" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(d)
@@ -26,7 +20,7 @@ Public Class ScriptingTests
         Return condition()
     End Function
 
-    <Fact(Skip:=NoCompileHere)>
+    <Fact>
     Public Sub CSharpScriptIsCompiledRunAndReturnsItsValue()
         Dim s As New ScriptBase("int x = 6; return x * 7;", ScriptBase.EnumScriptingCodeType.CSharp)
         ' The wrapper imports the garleDor namespaces and takes an AddInConnectionMCS.
@@ -45,7 +39,7 @@ Public Class ScriptingTests
         Assert.Contains(r.Errors, Function(e) e.Problem.StartsWith("Line 13 : "))
     End Sub
 
-    <Fact(Skip:=NoCompileHere)>
+    <Fact>
     Public Sub CSharpAddinFileIsCompiledLoadedAndCreated()
         Dim file = Path.Combine(NewFolder(), "Greeter.cs")
         IO.File.WriteAllText(file, "namespace Shop { public class Greeter { public string Hello() { return ""hi""; } } }")
@@ -67,8 +61,7 @@ Public Class ScriptingTests
         Directory.Delete(f.DirectoryName, True)
     End Sub
 
-    <Fact(Skip:=NoCompileHere & "; also, under Mono's inotify watcher the helper's LastAccess filter makes each reload's own " &
-        "read of the file raise Changed again, so reloads never stop")>
+    <Fact>
     Public Sub AddinFromFileHelperReloadsTheChangedAddin()
         Dim dir = NewFolder()
         ' Every DLL beside the add-in source is referenced, so the SDK goes beside it.

@@ -1,4 +1,5 @@
 Imports System.CodeDom.Compiler
+Imports System.Runtime.InteropServices
 Imports garleDor.Scripting
 Namespace Global.A
     ''' <summary>
@@ -13,6 +14,11 @@ Namespace Global.A
             Using provider As CodeDomProvider = If(t = ScriptBase.EnumScriptingCodeType.VB,
                 CType(New Microsoft.VisualBasic.VBCodeProvider(ProviderOptions), CodeDomProvider),
                 New Microsoft.CSharp.CSharpCodeProvider(ProviderOptions))
+                ' C#: references given by bare name are also looked up in the runtime's folder, its
+                ' Facades folder and the program's own folder.
+                Dim runtime As String = RuntimeEnvironment.GetRuntimeDirectory()
+                If t <> ScriptBase.EnumScriptingCodeType.VB Then p.CompilerOptions &=
+                    " /lib:""" & String.Join(",", runtime, IO.Path.Combine(runtime, "Facades"), AppDomain.CurrentDomain.BaseDirectory) & """"
                 Return provider.CompileAssemblyFromSource(p, code)
             End Using
         End Function
