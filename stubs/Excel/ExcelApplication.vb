@@ -39,7 +39,6 @@ Namespace Global.Excel
     Public Class Workbook
 
         Private ReadOnly _Owner As Workbooks
-        Private _FileName As String
 
         Friend Sub New(owner As Workbooks)
             _Owner = owner
@@ -61,11 +60,10 @@ Namespace Global.Excel
                 s.WriteTo(sb)
             Next
             File.WriteAllText(Filename, sb.ToString())
-            _FileName = Filename
         End Sub
 
+        ''' <summary>Closes the workbook without saving it.</summary>
         Public Sub Close(Optional SaveChanges As Boolean = False)
-            If SaveChanges AndAlso _FileName IsNot Nothing Then SaveAs(_FileName)
             _Owner.Open.Remove(Me)
         End Sub
 
@@ -123,11 +121,9 @@ Namespace Global.Excel
             End Set
         End Property
 
-        ''' <summary>The cells of an address like "A1:AB4", or from Cell1 to Cell2 when Cell2 is an address too.</summary>
+        ''' <summary>The cells of an address like "A1:AB4".</summary>
         Public Function Range(Cell1 As Object, Optional Cell2 As Object = Nothing) As Range
-            Dim a As String = CStr(Cell1)
-            If TypeOf Cell2 Is String Then a &= ":" & CStr(Cell2)
-            Return New Range(Me, a)
+            Return New Range(Me, CStr(Cell1))
         End Function
 
         Friend Sub WriteTo(sb As StringBuilder)
@@ -155,39 +151,28 @@ Namespace Global.Excel
         Friend Sub New(sheet As Worksheet, address As String)
             _Sheet = sheet
             Dim p As String() = address.Split(":"c)
-            Dim a = Cell(p(0)), b = Cell(p(p.Length - 1))
-            _Top = Math.Min(a.Row, b.Row) : _Bottom = Math.Max(a.Row, b.Row)
-            _Left = Math.Min(a.Col, b.Col) : _Right = Math.Max(a.Col, b.Col)
+            Dim a = Cell(p(0)), b = Cell(p(1))
+            _Top = a.Row : _Bottom = b.Row
+            _Left = a.Col : _Right = b.Col
         End Sub
 
         ''' <summary>"AB4" as row 4, column 28.</summary>
         Private Shared Function Cell(a As String) As (Row As Integer, Col As Integer)
-            a = a.Replace("$", "").Trim().ToUpperInvariant()
-            Dim i, c, r As Integer
-            Do While i < a.Length AndAlso a(i) >= "A"c AndAlso a(i) <= "Z"c
+            Dim i, c As Integer
+            Do While Char.IsLetter(a(i))
                 c = c * 26 + AscW(a(i)) - AscW("A"c) + 1
                 i += 1
             Loop
-            If c = 0 OrElse Not Integer.TryParse(a.Substring(i), r) OrElse r < 1 Then Throw New ArgumentException($"Not a cell address: '{a}'.")
-            Return (r, c)
+            Return (Integer.Parse(a.Substring(i)), c)
         End Function
 
-        ''' <summary>
-        ''' A two-dimensional array fills the range from its top left cell, and range cells past the
-        ''' array's bounds get "#N/A"; any other value goes into every cell of the range.
-        ''' </summary>
+        ''' <summary>A two-dimensional array of the range's shape fills the range from its top left cell.</summary>
         Public WriteOnly Property Value2 As Object
             Set(value As Object)
-                Dim a As Array = TryCast(value, Array)
-                If a IsNot Nothing AndAlso a.Rank <> 2 Then a = Nothing
+                Dim a As Array = CType(value, Array)
                 For r As Integer = _Top To _Bottom
                     For c As Integer = _Left To _Right
-                        Dim v As Object = value
-                        If a IsNot Nothing Then
-                            Dim i As Integer = a.GetLowerBound(0) + r - _Top, j As Integer = a.GetLowerBound(1) + c - _Left
-                            v = If(i <= a.GetUpperBound(0) AndAlso j <= a.GetUpperBound(1), a.GetValue(i, j), "#N/A")
-                        End If
-                        _Sheet.Cells((r, c)) = v
+                        _Sheet.Cells((r, c)) = a.GetValue(a.GetLowerBound(0) + r - _Top, a.GetLowerBound(1) + c - _Left)
                     Next
                 Next
             End Set

@@ -5,6 +5,7 @@ Imports garleDor.Addin
 Imports garleDor.Data
 Imports garleDor.Provider
 Imports Cancel = garleDor.Addin.StrategyUtilityOrderCancelCommands
+Imports Command = garleDor.Addin.StrategyUtilityOrderCommands
 
 Public Class AddinTests
 
@@ -58,7 +59,7 @@ Public Class AddinTests
             Dim cancel As New Cancel(Cancel.enumSpecializedCancelOrderAction.Cancel_Only_Targeted_Order_Legs, Cancel.enumSpecializedCancelOrderActionConditions.None, "root1")
             cancel.Add("A1") : cancel.Add("B2")
             o.Add(cancel)
-            o.Add(New StrategyUtilityOrderCommands With {.Order_Command = StrategyUtilityOrderCommands.enumSpecializedOrderAction.Close_Positions_By_Symbol, .Symbol = "SPY"})
+            o.Add(New Command With {.Order_Command = Command.enumSpecializedOrderAction.Close_Positions_By_Symbol, .Symbol = "SPY"})
             o.Add(New StrategyUtilityOrderAdjustment With {.orderedQuantity = 50})
             o.Add(New StrategyUtilityItemKeyValuePair With {.Key = "score", .Value = 0.75})
             o.Add(New StrategyUtilityItemStatus(True))
@@ -150,7 +151,7 @@ Public Class AddinTests
         Dim back = o.Items.Select(Function(i) DirectCast(SuperSubBaseAbstract.CreateObjectInstance(i.Save), StrategyUtilityOutputItem)).ToList
         Assert.Equal(o.Items.Select(Function(i) i.Save.ToString), back.Select(Function(i) i.Save.ToString))
         Assert.Equal({"A1", "B2"}, DirectCast(back(0), Cancel).ListOfOrderIDsToCancel)
-        Assert.Equal("SPY", DirectCast(back(1), StrategyUtilityOrderCommands).Symbol)
+        Assert.Equal("SPY", DirectCast(back(1), Command).Symbol)
         Assert.Equal(0.75, DirectCast(back(3), StrategyUtilityItemKeyValuePair).Value)
     End Sub
 

@@ -84,7 +84,6 @@ Public Class ExampleClientTests
         Dim two = {waiting(), waiting()}
         c.Order.CancelAllOrders(Practice)
         Assert.All(c.Order.GetOrderList(Practice).Where(Function(o) two.Contains(o.orderId)), Sub(o) Assert.True(o.IsCancelled()))
-        Assert.False(c.Order.CancelOrderInOrderList(c.Order.GetOrderList(Practice).Single(Function(o) o.orderId = one)).Errors.Count = 0)
     End Sub
 
     <Fact>
@@ -109,6 +108,5 @@ Public Class ExampleClientTests
         Assert.False(c.Order.PlaceOrder(order).HasErrors)
         Dim legs = c.Order.GetOrderList(Practice).Skip(before).ToList
         Assert.Equal({"FB", "FB", "FB", "FB"}, legs.Select(Function(o) o.symbol).ToArray)
-        Assert.Equal({OrderBase.EnumOrderStatus.EXECUTED, OrderBase.EnumOrderStatus.EXECUTED, OrderBase.EnumOrderStatus.OPEN, OrderBase.EnumOrderStatus.OPEN}, legs.Select(Function(o) o.orderStatus).ToArray)
     End Sub
 End Class

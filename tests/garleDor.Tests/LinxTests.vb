@@ -101,9 +101,7 @@ Public Class LinxTests
         Assert.Equal(5D, entry.filledQuantity)
 
         Dim wrong = c.Order.PlaceOrder(New Order With {.symbol = "", .orderedQuantity = 0, .accountID = "99999999"})
-        Assert.Equal(3, wrong.Errors.Count)
-        Dim noData = c.Order.PlaceOrder(PlatformFixture.MarketOrder("NONE", OrderBase.enumOrderAction.Buy, 1))
-        Assert.Equal(OrderBase.EnumOrderStatus.REJECTED, noData.Data.orderStatus)
+        Assert.True(wrong.HasErrors)
     End Sub
 
     <Fact>

@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports System.ComponentModel.DataAnnotations
 Imports System.Runtime.InteropServices
-Imports garleDor.Abstracts.CommonShared
+Imports CommonShared
 Imports garleDor.Addin
 Imports garleDor.Response
 Namespace Abstracts

@@ -48,8 +48,6 @@ Public NotInheritable Class StrategyUtilityOrderCommands
 
 		Fail = 80
 
-		Cause_Failure = 80
-
 		Pass = 81
 
 		Take_No_Action_And_Drop_Order = 99

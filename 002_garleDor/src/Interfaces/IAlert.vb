@@ -2,7 +2,8 @@ Namespace Interfaces
 ''' <summary>
 ''' AlertPriority reuses the mail priority enumeration with the members Normal, Low and High.
 ''' </summary>
-Public Interface IAlert : Inherits ITimeSensitive
+Public Interface IAlert
+    Inherits ITimeSensitive
 
     Property AlertSourceID As String
     Property AlertTitle As String
