@@ -16,9 +16,10 @@ Namespace Global.A
                 New Microsoft.CSharp.CSharpCodeProvider(ProviderOptions))
                 ' C#: references given by bare name are also looked up in the runtime's folder, its
                 ' Facades folder and the program's own folder.
-                Dim runtime As String = RuntimeEnvironment.GetRuntimeDirectory()
-                If t <> ScriptBase.EnumScriptingCodeType.VB Then p.CompilerOptions &=
-                    " /lib:""" & String.Join(",", runtime, IO.Path.Combine(runtime, "Facades"), AppDomain.CurrentDomain.BaseDirectory) & """"
+                If t <> ScriptBase.EnumScriptingCodeType.VB Then
+                    Dim runtime As String = RuntimeEnvironment.GetRuntimeDirectory()
+                    p.CompilerOptions &= " /lib:""" & String.Join(",", runtime, IO.Path.Combine(runtime, "Facades"), AppDomain.CurrentDomain.BaseDirectory) & """"
+                End If
                 Return provider.CompileAssemblyFromSource(p, code)
             End Using
         End Function

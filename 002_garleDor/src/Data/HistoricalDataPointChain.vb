@@ -454,7 +454,16 @@ Public NotInheritable Class HistoricalDataPointChain
 #Region "Standard Data Methods"
 
     Public Sub Remove(e As HistoricalDataPoint)
-        Try : _Data = New ConcurrentQueue(Of HistoricalDataPoint)(Data.Where(Function(d) d IsNot e)) : Catch ex As Exception : End Try
+        Dim head As HistoricalDataPoint = Nothing
+        Try
+            ' The head (where trimming and Clear remove) is dequeued; any other bar is left out of a new queue.
+            If Data.TryPeek(head) AndAlso head Is e Then
+                Data.TryDequeue(head)
+            Else
+                _Data = New ConcurrentQueue(Of HistoricalDataPoint)(Data.Where(Function(d) d IsNot e))
+            End If
+        Catch ex As Exception
+        End Try
     End Sub
 
     Public Sub RemoveAt(index As Integer)
