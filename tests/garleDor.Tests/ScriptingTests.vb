@@ -31,6 +31,15 @@ Public Class ScriptingTests
     End Sub
 
     <Fact>
+    Public Sub VBScriptIsCompiledRunAndReturnsItsValue()
+        Dim s As New ScriptBase("Dim t As Decimal = 0" & vbLf & "For Each v As Decimal In {2.5D, 4D, 7.25D} : t += v : Next" & vbLf & "Return t * 2", ScriptBase.EnumScriptingCodeType.VB)
+        s.ReferencedAssemblies.Add(GetType(ScriptBase).Assembly.Location)
+        Dim r = ScriptingHelper.RunScript(s, New Object() {Nothing})
+        Assert.False(r.HasErrors, String.Join(" | ", r.Errors.Select(Function(e) e.Problem)))
+        Assert.Equal(27.5D, CDec(r.Data))
+    End Sub
+
+    <Fact>
     Public Sub ScriptWithSyntaxErrorReturnsTheCompilerError()
         Dim s As New ScriptBase("return 6 * ;", ScriptBase.EnumScriptingCodeType.CSharp)
         Dim r = ScriptingHelper.RunScript(s, New Object() {Nothing})
@@ -48,6 +57,16 @@ Public Class ScriptingTests
         Assert.True(IO.File.Exists(file & ".Main.DLL"))
         Dim addin As Object = ScriptingHelper.LoadAddin(a.Data, "shop.greeter")
         Assert.Equal("hi", addin.Hello())
+    End Sub
+
+    <Fact>
+    Public Sub AddinFileThatDoesNotCompileReportsWhy()
+        Dim file = Path.Combine(NewFolder(), "Broken.cs")
+        IO.File.WriteAllText(file, "namespace Desk { public class Broken { public int X() { return 1 } } }")
+        Dim a = ScriptingHelper.LoadAssemblyFromFile(file)
+        Assert.Null(a.Data)
+        Assert.Contains(a.Errors, Function(e) e.Problem.StartsWith("Line 1 : "))
+        Assert.Contains("Line 1 : ", IO.File.ReadAllText(file & ".CompilerError.txt"))
     End Sub
 
     <Fact>

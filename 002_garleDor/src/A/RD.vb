@@ -14,12 +14,10 @@ Namespace Global.A
             Using provider As CodeDomProvider = If(t = ScriptBase.EnumScriptingCodeType.VB,
                 CType(New Microsoft.VisualBasic.VBCodeProvider(ProviderOptions), CodeDomProvider),
                 New Microsoft.CSharp.CSharpCodeProvider(ProviderOptions))
-                ' C#: references given by bare name are also looked up in the runtime's folder, its
+                ' References given by bare name are also looked up in the runtime's folder, its
                 ' Facades folder and the program's own folder.
-                If t <> ScriptBase.EnumScriptingCodeType.VB Then
-                    Dim runtime As String = RuntimeEnvironment.GetRuntimeDirectory()
-                    p.CompilerOptions &= " /lib:""" & String.Join(",", runtime, IO.Path.Combine(runtime, "Facades"), AppDomain.CurrentDomain.BaseDirectory) & """"
-                End If
+                Dim runtime As String = RuntimeEnvironment.GetRuntimeDirectory()
+                p.CompilerOptions &= " /lib:""" & String.Join(",", runtime, IO.Path.Combine(runtime, "Facades"), AppDomain.CurrentDomain.BaseDirectory) & """"
                 Return provider.CompileAssemblyFromSource(p, code)
             End Using
         End Function

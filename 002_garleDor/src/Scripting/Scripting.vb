@@ -334,8 +334,10 @@ Namespace Scripting
                     Select Case 1
                         Case 1
                             Dim res = CompileScript(rs)
-                            If res.Errors.HasErrors Then
+                            If res.Errors.HasErrors OrElse res.Data.Errors.HasErrors Then
                                 g.Errors.AddRange(res.Errors)
+                                If res.Data IsNot Nothing Then _
+                                    For Each c As CompilerError In res.Data.Errors : g.Errors.Add(New Exception(String.Format("Line {0} : {1}", c.Line, c.ErrorText))) : Next
                                 Try
                                     ' Errors go to "<source>.CompilerError.txt", one line each, as
                                     ' the error's time followed by the problem.
