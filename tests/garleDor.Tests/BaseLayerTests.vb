@@ -142,11 +142,13 @@ Public Class BaseLayerTests
         Assert.Equal({3, 4, 5}, limited.ToArray)
 
         Dim constrained As New ConcurrentListWithContraints(Of Integer)(Function(i) i > 0, Function(i) i <> 2)
-        For Each i In {2, -1, 3}
+        For Each i In {2, -1, 3, 4}
             constrained.Add(i)
         Next
         constrained.Remove(2)
-        Assert.Equal({2, 3}, constrained.ToArray)
+        Assert.Equal({2, 3, 4}, constrained.ToArray)
+        constrained.Remove(3)
+        Assert.Equal({2, 4}, constrained.ToArray)
     End Sub
 
     <Fact>

@@ -38,13 +38,13 @@ Public Class ConcurrentListWithContraints(Of T)
         Try
             If RemoveContraint Is Nothing Then
                 If Me.Contains(e) Then
-                    TryDequeue(e)
+                    RemoveItem(e)
                 End If
             Else
                 ' AndAlso short-circuits, so RemoveContraint only runs for items that Contains
                 ' finds.
                 If Me.Contains(e) AndAlso RemoveContraint.Invoke(e) Then
-                    TryDequeue(e)
+                    RemoveItem(e)
                 End If
             End If
             ' True only means no exception occurred; an absent or refused item still returns True.
@@ -53,6 +53,20 @@ Public Class ConcurrentListWithContraints(Of T)
             Return False
         End Try
     End Function
+    ''' <summary>
+    ''' Takes every item out and puts back all but the first one equal to e, in their order.
+    ''' </summary>
+    Private Sub RemoveItem(e As T)
+        Dim iItems As New List(Of T)
+        Dim iItem As T
+        While TryDequeue(iItem)
+            iItems.Add(iItem)
+        End While
+        iItems.Remove(e)
+        For Each iItem In iItems
+            Enqueue(iItem)
+        Next
+    End Sub
     ''' <summary>
     ''' Takes the defined entry and adds to the queue based on contraint definitions. 
     ''' </summary>
