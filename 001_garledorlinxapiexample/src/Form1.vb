@@ -16,9 +16,9 @@ Public Class Form1
         Return GetOrderFromTemplate("templateOrder.ids_Order")
     End Function
     ''' <summary>
-    ''' Always returns a new Order, even when the file is missing or fails to load or throws. The
-    ''' message box is the only sign of failure. The result is also stored in _Order. The template
-    ''' is looked up in the folder of the executing assembly.
+    ''' Returns the loaded Order, or Nothing when the file is missing or fails to load or throws,
+    ''' after a message box. The result is also stored in _Order. The template is looked up in the
+    ''' folder of the executing assembly.
     ''' </summary>
     Private Function GetOrderFromTemplate(Name As String) As Order
         _Order = New Order
@@ -31,12 +31,15 @@ Public Class Form1
                     MessageBox.Show("Template Loaded!")
                 Else
                     MessageBox.Show("Template Not loaded!")
+                    _Order = Nothing
                 End If
             Else
                 MessageBox.Show("Path To template doesn't exist")
+                _Order = Nothing
             End If
         Catch ex As Exception
             MessageBox.Show("Problem loading template file : 1013 " + ex.Message)
+            _Order = Nothing
         End Try
 
         Return _Order
@@ -117,12 +120,12 @@ Public Class Form1
         'Wait for a limit order to be executed.
         Dim orderlist = LinxClient1.Order.GetOrderList(Order.accountID)
         Dim ordervm As OrderList = Nothing
-        While ordervm Is Nothing
+        While ordervm Is Nothing AndAlso Now.Subtract(_timer).TotalSeconds < 30
             orderlist = LinxClient1.Order.GetOrderList(Order.accountID)
-            ' Blocks the UI thread, polling every 500 ms. The loop ends only when the list holds
-            ' an executed order that enters a trade. That match can be any such order in the
-            ' account, not just the one placed above. LastOrDefault takes the last match in list
-            ' order.
+            ' Blocks the UI thread, polling every 500 ms. The loop ends when the list holds an
+            ' executed order that enters a trade, or 30 seconds after the order was placed. That
+            ' match can be any such order in the account, not just the one placed above.
+            ' LastOrDefault takes the last match in list order.
             ordervm = (From OrderinList In orderlist Where (OrderinList.orderStatus = OrderBase.EnumOrderStatus.Executed AndAlso OrderinList.IsEnteringTrade()) Select OrderinList).LastOrDefault
             Threading.Thread.Sleep(500)
         End While

@@ -17,8 +17,8 @@ Partial Public NotInheritable Class ValueBenchmarkControl
 	Private WithEvents _ValueBenchmark As ValueBenchmark
 
 	''' <summary>
-	''' The default New ValueBenchmark is built once at registration, so controls without their own
-	''' value share that instance.
+	''' The default New ValueBenchmark is built once at registration and shared, so each control
+	''' sets its own in New.
 	''' </summary>
 	Public Shared ValueBenchmarkProperty As DependencyProperty = DependencyProperty.Register("ValueBenchmark", GetType(ValueBenchmark), GetType(ValueBenchmarkControl), New FrameworkPropertyMetadata(New ValueBenchmark, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, New PropertyChangedCallback(AddressOf OnValueBenchmarkPropertyChanged)))
 
@@ -31,6 +31,8 @@ Partial Public NotInheritable Class ValueBenchmarkControl
 		' Set before InitializeComponent so bindings like ValueBenchmark.Weight resolve against
 		' this control.
 		Me.DataContext = Me
+		' Its own value, so loading settings into it leaves the shared default unchanged.
+		Me.ValueBenchmark = New ValueBenchmark
 
 		' Dieser Aufruf ist für den Designer erforderlich.
 		InitializeComponent()

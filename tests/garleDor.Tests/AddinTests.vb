@@ -204,6 +204,14 @@ Public Class AddinTests
     End Sub
 
     <Fact>
+    Public Sub SymbolSelectorSettingTakesTheFilterOfASelectorInputOnly()
+        Dim s As New SymbolSelectorSetting With {.Input = New InputBase}
+        Assert.Equal(SymbolSelectorInput.EnumFinalSymbolSelectionFilterType.First, s.Filter)
+        s.Input = New SymbolSelectorInput With {.Filter = SymbolSelectorInput.EnumFinalSymbolSelectionFilterType.Last}
+        Assert.Equal(SymbolSelectorInput.EnumFinalSymbolSelectionFilterType.Last, s.Filter)
+    End Sub
+
+    <Fact>
     Public Sub PropertyExtensionOffersTheParentInputsValidProperties()
         Dim ext As New IntervalExtension
         Dim parent As New MarketCondition With {.Input = New SignalInput}

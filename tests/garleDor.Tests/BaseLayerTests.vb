@@ -35,6 +35,32 @@ Public Class BaseLayerTests
     End Sub
 
     <Fact>
+    Public Sub SavedNumbersComeBackUnderADecimalCommaCulture()
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim level As New PriceLevelOutput
+            level.SetPropertyByName("Pen", "#FFFF0000,1.5")
+            Assert.Equal(1.5, CType(level.Copy, PriceLevelOutput).GetValueByName("Pen").Thickness)
+            Dim bar As New Data.HistoricalDataPoint(1.5D, 2.5D, 0.5D, 1.25D, 10, New Date(2020, 3, 2, 9, 30, 0))
+            Dim back As New Data.HistoricalDataPoint(bar.Save)
+            Assert.Equal((1.5, 2.5, 0.5, 1.25, 10L, bar.Date), (back.Open, back.High, back.Low, back.Close, back.Volume, back.Date))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ObjectsInsideALargerDocumentComeBackFromTheXmlSerializer()
+        Dim s As New Xml.Serialization.XmlSerializer(GetType(List(Of AlertItem)))
+        Dim w As New StringWriter
+        s.Serialize(w, New List(Of AlertItem) From {New AlertItem With {.Title = "one"}, New AlertItem With {.Title = "two"}})
+        Dim job = Threading.Tasks.Task.Run(Function() CType(s.Deserialize(New StringReader(w.ToString)), List(Of AlertItem)))
+        Assert.True(job.Wait(10000), "the reader did not move past the first object")
+        Assert.Equal({"one", "two"}, job.Result.Select(Function(a) a.Title))
+    End Sub
+
+    <Fact>
     Public Sub LoadingFollowsTheValueRules()
         ' Copy of an object that derives straight from SuperSubBaseAbstract.
         Dim bench As New Benchmark("fill", "Fill time") With {.TotalMilliseconds = 12}
@@ -74,6 +100,8 @@ Public Class BaseLayerTests
         input.Range.Range_Starts = FinanceModelRange.EnumRangeLImits.Neg_1
         input.Value = 0.5D
         Assert.Equal(0.25D, input.GetFinalValue)
+        Assert.Equal({FinanceModelRange.EnumRangeMeaning.Bad, FinanceModelRange.EnumRangeMeaning.Mid_Value, FinanceModelRange.EnumRangeMeaning.Good},
+                     {0D, 0.5D, 1D}.Select(Function(v) New FinanceModelInput With {.Value = v}.GetSentiment).ToArray)
     End Sub
 
     <Fact>
@@ -115,6 +143,7 @@ Public Class BaseLayerTests
         Assert.Equal("http://localhost:9000/garleDor.Addin.AddInOrderApplication", LinxUtility.GetServiceFullAddress(config, GetType(AddInOrderApplication)))
         Assert.Equal("https", LinxServiceConfigurationBase.GetProtocol(LinxServiceConfigurationBase.EnumBindingType.BasicHttps))
         Assert.IsType(Of BasicHttpBinding)(config.CreateBinding(LinxServiceConfigurationBase.EnumBindingType.BasicHttps))
+        Assert.Equal("https", config.CreateBinding(LinxServiceConfigurationBase.EnumBindingType.BasicHttps).Scheme)
         Assert.False(LinxUtility.IsLinxServiceObject(GetType(AlertItem)))
     End Sub
 #End Region
@@ -163,6 +192,24 @@ Public Class BaseLayerTests
         Assert.True(data.ContainsKey(key, "A"))
         data.Remove(key, "A")
         Assert.False(data.ContainsKey(key, "A"))
+        Assert.True(data.Add(key & "x", New OwnershipCrendential(Of Object)("A1", 7)))
+        Assert.False(data.ContainsKey(key, "xA1"))
+    End Sub
+
+    <Fact>
+    Public Sub ItemRemovedWhileAddingLeavesAtTheCommitWithItsNotice()
+        Dim c As New GSObservableCollection(Of BaseAbstract)
+        Dim a As New BaseAbstract, b As New BaseAbstract
+        Dim removed As New List(Of Object)
+        AddHandler c.CollectionChanged, Sub(s, e)
+                                            If e.Action = Specialized.NotifyCollectionChangedAction.Remove Then removed.AddRange(e.OldItems.Cast(Of Object))
+                                            ' Removing while an add is under way only marks the item.
+                                            If e.Action = Specialized.NotifyCollectionChangedAction.Add AndAlso e.NewItems(0) Is b Then c.Remove(a)
+                                        End Sub
+        c.Add(a)
+        c.Add(b)
+        Assert.Equal((1, b), (c.Count, c(0)))
+        Assert.Equal({a}, removed)
     End Sub
 
     <Fact>

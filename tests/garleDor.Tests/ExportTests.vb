@@ -36,6 +36,11 @@ Public Class ExportTests
         Dim d As DataSet = TwoTables()
         Dim lines As String()() = File.ReadAllLines(Written(d, Export.ExportFormats.CSV_Comma_Delimited)).Select(Function(l) l.Split(","c)).ToArray
         Assert.Equal(Cells(d.Tables("Quotes")), lines)
+        ' A table of the set is written itself; a value with the delimiter or a quote is quoted.
+        d.Tables("Orders").Rows.Add(4, "Buy, ""at open""", 5)
+        Dim p As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".csv")
+        Assert.False(Export.ExportData(d.Tables("Orders"), p, Export.ExportFormats.CSV_Comma_Delimited).CancelOrFailed)
+        Assert.Equal({"Id,Side,Qty", "1,Buy,100", "2,Sell,50", "3,Buy,10", "4,""Buy, """"at open"""""",5"}, File.ReadAllLines(p))
     End Sub
 
     <Fact>

@@ -163,6 +163,7 @@ Public Class ModelTests
         Dim perShare As New BrokerCommissionStructure(0.01D, 0.02D, 1D, 1.5D, True)
         Assert.Equal((2D, 3.5D), (perShare.GetCommissionFee(buy), perShare.GetCommissionFee(sell)))
         Assert.Equal(1.01D, New BrokerCommissionStructure(0.01D, 0.02D, 1D, 1.5D, False).GetCommissionFee(buy))
+        Assert.Equal(2D, New BrokerCommissionStructure With {.EntryFeePerShareOrContract = 0.01D, .EntryBaseFee = 1D, .FeesAreCalculatedPerShare = 1}.GetCommissionFee(buy))
         Dim hb As New OrderHistoryReference(buy), hs As New OrderHistoryReference(sell)
         Assert.Equal((-1000D, 1100D, 1000D), (hb.GetMarketValueBasedOnEnterExit, hs.GetMarketValueBasedOnEnterExit, hb.MarketValue))
         Assert.Equal((True, False), (hb.IsCompletelyFilled, hs.IsCompletelyFilled))
@@ -177,6 +178,8 @@ Public Class ModelTests
         Assert.Equal(300, MarketMath.ConvertShares(q, 10000, dollars, up, 2))
         Assert.Equal(150, MarketMath.ConvertShares(q, 150, MarketMath.EnumShareConversionType.By_Shares_or_Lots, up, 2))
         Assert.Equal(0, MarketMath.ConvertShares(New Quote, 10000, dollars, down, 0))
+        Dim modeAverage = MarketMath.EnumMathCalculationTypes.Mode_Average
+        Assert.Equal((2.0, 3.0), (MarketMath.CalcMath({1.0, 2, 2, 9, 10, 11}, modeAverage), MarketMath.CalcMath({1.0, 3, 8}, modeAverage)))
     End Sub
 
     <Fact>
@@ -185,6 +188,7 @@ Public Class ModelTests
         Assert.Equal({False, True, True, False}, {7.99, 8, 20, 20.01}.Select(Function(h) MarketMath.IsMarketHours(d.AddHours(h))))
         Assert.Equal(New Date(2020, 2, 28), MarketMath.GetPreviousTradingDay(d, True))
         Assert.Equal(New Date(2020, 3, 1), MarketMath.GetPreviousTradingDay(d, False))
+        Assert.Equal((True, False), (IsSameDateHour(d.AddMinutes(5), d.AddMinutes(45)), IsSameDateHour(d, d.AddDays(1))))
     End Sub
 
     Private Shared Function DataContractRoundTrip(Of T)(o As T) As T
@@ -244,7 +248,21 @@ Public Class ModelTests
         c.Append(New Quote With {.symbol = "SPY", .lastTrade = 0D, .DateTime = t0.AddMinutes(10)})
         Assert.Equal((1, 12.0, t0.AddMinutes(-2)), (c.Data.Count, c.Data(0).High, c.Data(0).Date))
         Assert.False(c.CanAppend(New Quote With {.symbol = "QQQ", .lastTrade = 1D}))
-        Assert.Empty(c.ConvertTo(HistQuoteDataBaseRequest.EnumBarInterval._15_Minute).Data)
+        Assert.Single(c.ConvertTo(HistQuoteDataBaseRequest.EnumBarInterval._15_Minute).Data)
+        Assert.Empty(c.ConvertTo(HistQuoteDataBaseRequest.EnumBarInterval._1_Minute).Data)
+        c.Add(Nothing)
+        c.Add(New HistoricalDataPoint(1D, 1D, 1D, 1D, 0, t0))
+        Assert.Equal(2, c.Save.Elements.Count)
+    End Sub
+
+    <Fact>
+    Public Sub TickAndTimeSalesChainsTakeTheirItems()
+        Assert.Equal(50, New TickChain(New TickRequest With {.Symbol = "SPY", .MaxTicks = 50}).MaxTicks)
+        Dim t As New TimeSalesItemChain
+        Threading.Thread.Sleep(5)
+        t.AddRange({New TimeSalesItem, Nothing, New TimeSalesItem})
+        Assert.True(t.IsHealthy)
+        Assert.Equal(2, t.Save.Elements.Count)
     End Sub
 
     <Fact>
@@ -269,6 +287,9 @@ Public Class ModelTests
         Dim t As New MarketCondition With {.ConditionType = MarketCondition.EnumConditionTypes.Time, .TimeType = MarketCondition.EnumTimeTypes.Time_of_Day, .Operator = EnumOperatorTypes.Between, .ValueDateStart = New Date(2020, 1, 1, 9, 30, 0), .ValueDateEnd = New Date(2020, 1, 1, 16, 0, 0)}
         Assert.True(t.GetConditionStatus(New Date(2021, 5, 5, 10, 0, 0)).Valid)
         Assert.False(t.GetConditionStatus(New Date(2021, 5, 5, 17, 0, 0)).Valid)
+        ' Wednesdays 9:30 to 16:00, as 2020-01-01 was one: 2021-05-05 is a Wednesday, 2021-05-04 a Tuesday.
+        t.TimeType = MarketCondition.EnumTimeTypes.Day_of_the_Week
+        Assert.Equal({True, False}, {5, 4}.Select(Function(day) t.GetConditionStatus(New Date(2021, 5, day, 10, 0, 0)).Valid).ToArray)
         Dim failedAnd = {New KeyValuePair(Of EnumBooleanOperatorTypes, Boolean)(EnumBooleanOperatorTypes.And, False)}.ToList
         Assert.Equal({False, True}, {EnumBooleanOperatorTypes.And_Also, EnumBooleanOperatorTypes.Or}.Select(Function(b) MarketCondition.CanProcessType(b, failedAnd)))
     End Sub
@@ -278,6 +299,19 @@ Public Class ModelTests
         Dim k As New KeyWord With {.KeyWordStatement = "(", .Weight = 10}
         Assert.Equal((0D, "Errors in keyword"), (k.RankText("a ( b"), k.ErrorInSearch))
         Assert.Equal((0D, 0, ""), (k.RankText(""), k.Found, k.ErrorInSearch))
+        Assert.False(New NewsSourceWithABrokenRule().IsValid)
+    End Sub
+
+    Private Class NewsSourceWithABrokenRule
+        Inherits NewsSource
+        Public Overrides Sub ApplyRules()
+            Errors.Add("Broken rule")
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub AccountGroupIsAGroupWhicheverConstructorMakesIt()
+        Assert.Equal((True, True), (New AccountGroup().IsGroupedAccount, New AccountGroup("Swing").IsGroupedAccount))
     End Sub
 
 End Class

@@ -33,6 +33,7 @@ Public Class ScriptingTests
     <Fact>
     Public Sub VBScriptIsCompiledRunAndReturnsItsValue()
         Dim s As New ScriptBase("Dim t As Decimal = 0" & vbLf & "For Each v As Decimal In {2.5D, 4D, 7.25D} : t += v : Next" & vbLf & "Return t * 2", ScriptBase.EnumScriptingCodeType.VB)
+        Assert.True(s.IsValid)
         s.ReferencedAssemblies.Add(GetType(ScriptBase).Assembly.Location)
         Dim r = ScriptingHelper.RunScript(s, New Object() {Nothing})
         Assert.False(r.HasErrors, String.Join(" | ", r.Errors.Select(Function(e) e.Problem)))

@@ -75,10 +75,12 @@ Namespace Global.A
         ''' A hash code for this instance, suitable for use in hashing algorithms and data structures like a hash table. 
         ''' </returns>
         Public Overrides Function GetHashCode() As Integer
-            Dim hashCode As Integer = 1445180945
+            Dim hashCode As Long = 1445180945
             ' Null parts contribute 0, which matches Equals treating two nulls as equal. Order
-            ' matters: swapping Value and Occurrence gives a different hash.
-            Return (hashCode * -1521134295 + If(Me._Value IsNot Nothing, Me._Value.GetHashCode(), 0)) * -1521134295 + If(Me._Occurrence IsNot Nothing, Me._Occurrence.GetHashCode(), 0)
+            ' matters: swapping Value and Occurrence gives a different hash. Each step keeps the low
+            ' 32 bits, as the products overflow an Integer.
+            hashCode = (hashCode * -1521134295 + If(Me._Value IsNot Nothing, Me._Value.GetHashCode(), 0)) And &HFFFFFFFFL
+            Return CInt((hashCode * -1521134295 + If(Me._Occurrence IsNot Nothing, Me._Occurrence.GetHashCode(), 0)) And &H7FFFFFFFL)
         End Function
 
         Public Overloads Function Equals(val As ID(Of T, B)) As Boolean Implements IEquatable(Of ID(Of T, B)).Equals

@@ -11,13 +11,14 @@ Namespace Abstracts
 
 
         ''' <summary>
-        ''' Only this constructor marks the object as a group. New(iTitle) does not call it.
+        ''' Marks the object as a group. New(iTitle) calls it first.
         ''' </summary>
         Public Sub New()
             TradingContextType = EnumTradingContextType.Group
         End Sub
 
         Public Sub New(iTitle As String)
+            Me.New()
             Title = iTitle
         End Sub
 

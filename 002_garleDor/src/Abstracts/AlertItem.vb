@@ -304,8 +304,8 @@ Namespace Abstracts
     End Function
 
     Public Overrides Function IsValid() As Boolean
-        Me.ApplyRules()
         Me.Errors.Clear()
+        Me.ApplyRules()
         Return Not Me.Errors.HasErrors
     End Function
 

@@ -107,8 +107,8 @@ Namespace Abstracts
         End Property
 
         Public Overrides Function IsValid() As Boolean
-            ApplyRules()
             Me.Errors.Clear()
+            ApplyRules()
             Return Not Me.Errors.HasErrors
 
         End Function

@@ -312,7 +312,7 @@ Public Class CommonShared
         Return x.Minute = b.Minute
     End Function
     Public Shared Function IsSameDateHour(ByVal x As Date, ByVal b As Date) As Boolean
-        Return IsSameDateTime(x, b) AndAlso IsSameHour(x, b)
+        Return x.Date = b.Date AndAlso IsSameHour(x, b)
     End Function
     Public Shared Function IsSameDateHourMinute(ByVal x As Date, ByVal b As Date) As Boolean
         Return IsSameDateHour(x, b) AndAlso b.Minute = x.Minute

@@ -37,19 +37,21 @@ Namespace Abstracts
         Friend Function GetSentiment(ByVal value As Decimal) As EnumRangeMeaning
             Dim sentiments = New Generic.List(Of EnumRangeMeaning)
             If Range_Mid_Meaning = EnumRangeMeaning.Mid_Value Then
-                sentiments.Add(Range_Starts)
-                sentiments.Add(Range_Ends)
+                sentiments.Add(Range_Start_Meaning)
+                sentiments.Add(Range_Mid_Meaning)
 
-                sentiments.Add(Range_Ends)
+                sentiments.Add(Range_End_Meaning)
             Else
-                sentiments.Add(Range_Starts)
-                sentiments.Add(Range_Starts)
+                sentiments.Add(Range_Start_Meaning)
+                sentiments.Add(Range_Start_Meaning)
                 sentiments.Add(Range_Mid_Meaning)
                 sentiments.Add(Range_Mid_Meaning)
-                sentiments.Add(Range_Ends)
+                sentiments.Add(Range_End_Meaning)
 
             End If
-            Dim percentage = Math.Round(value / ((sentiments.Count - 1) / 100))
+            ' The value's place from the range start to its end picks the item: with the default 0
+            ' to 1 range, 0.5 gives index 1 of 3.
+            Dim percentage = Math.Round((value - GetRange(Range_Starts)) / (GetRange(Range_Ends) - GetRange(Range_Starts)) * (sentiments.Count - 1))
 
 
             Return sentiments(percentage)

@@ -126,9 +126,10 @@ Namespace Abstracts
         Function GetCachedImagePath() As String
             Try
                 If URLPathExist() AndAlso LocalFileExist() = False Then
-                    Dim webClient As New WebClient()
+                    Using webClient As New WebClient()
 
-                    webClient.DownloadFile(URLImagePath, LocalImagePath)
+                        webClient.DownloadFile(URLImagePath, LocalImagePath)
+                    End Using
                 End If
             Catch
             End Try
@@ -155,9 +156,16 @@ Namespace Abstracts
         Function GetImageSource() As ImageSource
             Select Case ImageSourceMode
                 Case EnumImageSourceMode.From_Local_Path
-                    Return New BitmapImage(New Uri(GetCachedImagePath))
+                    ' A relative folder is taken from the current directory.
+                    Return New BitmapImage(New Uri(Path.GetFullPath(GetCachedImagePath)))
                 Case EnumImageSourceMode.From_BitMap_In_Memory
-                    Return Interop.Imaging.CreateBitmapSourceFromHBitmap(Bitmap.GetHbitmap, IntPtr.Zero, System.Windows.Int32Rect.Empty, BitmapSizeOptions.FromWidthAndHeight(Bitmap.Width, Bitmap.Height))
+                    ' The source holds its own copy, so the GDI bitmap is deleted once it is made.
+                    Dim hBitmap As IntPtr = Bitmap.GetHbitmap
+                    Try
+                        Return Interop.Imaging.CreateBitmapSourceFromHBitmap(hBitmap, IntPtr.Zero, System.Windows.Int32Rect.Empty, BitmapSizeOptions.FromWidthAndHeight(Bitmap.Width, Bitmap.Height))
+                    Finally
+                        DeleteObject(hBitmap)
+                    End Try
 
             End Select
             Return Nothing
@@ -165,6 +173,8 @@ Namespace Abstracts
 
 
         Public Property Bitmap As System.Drawing.Bitmap
+
+        Private Declare Function DeleteObject Lib "gdi32" (hObject As IntPtr) As Boolean
 
 
     End Class

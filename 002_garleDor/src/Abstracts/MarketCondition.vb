@@ -827,8 +827,9 @@ Public NotInheritable Class MarketCondition
         Dim InputValue As Object = d
         Select Case _TimeType
             Case EnumTimeTypes.Day_of_the_Week
-                Min = JustTimeOfDayFromDay(CDate(Min), d)
-                Max = JustTimeOfDayFromDay(CDate(Max), d)
+                ' Each value's weekday and time of day, in the week of d.
+                Min = JustTimeOfDayFromDay(CDate(Min), MarketMath.GetXDayInWeek(d, CDate(Min).DayOfWeek))
+                Max = JustTimeOfDayFromDay(CDate(Max), MarketMath.GetXDayInWeek(d, CDate(Max).DayOfWeek))
             Case EnumTimeTypes.Time_of_Day
                 Min = JustTimeOfDay(CDate(Min))
                 Max = JustTimeOfDay(CDate(Max))

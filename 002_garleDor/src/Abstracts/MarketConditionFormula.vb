@@ -61,10 +61,10 @@ Namespace Abstracts
         End Sub
 
         Public Overrides Function IsValid() As Boolean
-            ApplyRules()
-            ' Errors is cleared after ApplyRules runs, so the result depends only on the checks
-            ' below.
+            ' Cleared first so earlier messages do not carry over; the errors ApplyRules records
+            ' count with the checks below.
             Errors.Clear()
+            ApplyRules()
             ' In VB, a Nothing string and an empty string both equal Nothing. Items are checked
             ' only when a formula is present.
             If Formula = Nothing Then

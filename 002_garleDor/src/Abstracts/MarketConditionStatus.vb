@@ -345,9 +345,9 @@ Public NotInheritable Class NewsSourceNavigation : Inherits BaseAbstract
     Get
       Select Case NavigationType
         Case EnumType.News
-          Return String.Format("pack://application:,,/Resources/Graphics/News_Plus_32.png")
+          Return String.Format("pack://application:,,,/Resources/Graphics/News_Plus_32.png")
         Case Else
-          Return String.Format("pack://application:,,/Resources/Graphics/Folder_32.png")
+          Return String.Format("pack://application:,,,/Resources/Graphics/Folder_32.png")
       End Select
     End Get
   End Property
@@ -601,8 +601,8 @@ Public Class NewsSource : Inherits BaseAbstract
   End Sub
 
   Public Overrides Function IsValid() As Boolean
-    ApplyRules()
     Errors.Clear()
+    ApplyRules()
     Return Not Errors.HasErrors()
   End Function
 

@@ -29,7 +29,7 @@ Namespace Abstracts
     ''' a fraction, so 1 means every trade wins. Example: 60, 200, 100 gives 0.6 × 200 − 0.4 × 100 =
     ''' 80. The signs of the amounts are ignored.
     ''' </summary>
-    Public Shared Function Profitability(pctWinsOutOf100 As Decimal, avgWinAmount As Integer, avgLossAmount As Decimal) As Decimal
+    Public Shared Function Profitability(pctWinsOutOf100 As Decimal, avgWinAmount As Decimal, avgLossAmount As Decimal) As Decimal
         If pctWinsOutOf100 > 1 Then pctWinsOutOf100 = pctWinsOutOf100 / 100
         Dim PctLosses As Decimal = 1 - pctWinsOutOf100
         Return (pctWinsOutOf100 * Math.Abs(avgWinAmount)) - (PctLosses * Math.Abs(avgLossAmount))
@@ -134,7 +134,8 @@ Namespace Abstracts
     End Enum
     ''' <summary>
     ''' An empty list gives NaN for Average (0 / 0 in Double) and throws for Min, Max and Range.
-    ''' Unknown types return 0.
+    ''' Mode_Average averages the modes, or gives the median when no value repeats. Unknown types
+    ''' return 0.
     ''' </summary>
     Public Shared Function CalcMath(l As IEnumerable(Of Double), e As EnumMathCalculationTypes) As Double
         Select Case e
@@ -143,7 +144,7 @@ Namespace Abstracts
             Case EnumMathCalculationTypes.Median
                 Return Median(l)
             Case EnumMathCalculationTypes.Mode_Average
-                Modes(l).Count()
+                If Modes(l).Count() > 0 Then Return Modes(l).Average()
                 Return Median(l)
             Case EnumMathCalculationTypes.Range
                 Return (l.Max - l.Min)

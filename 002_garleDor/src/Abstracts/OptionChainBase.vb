@@ -196,20 +196,20 @@ Namespace Abstracts
         End Sub
 
         ''' <summary>
-        ''' True when CurrentStockPrice is at or below the strike. At equality, both sides report
+        ''' True when CurrentStockPrice is at or above the strike. At equality, both sides report
         ''' true.
         ''' </summary>
         Friend Function CallIsInTheMoney() As Boolean
-            Return CurrentStockPrice <= strikePrice
-        End Function
-
-        Friend Function PutIsInTheMoney() As Boolean
             Return CurrentStockPrice >= strikePrice
         End Function
 
+        Friend Function PutIsInTheMoney() As Boolean
+            Return CurrentStockPrice <= strikePrice
+        End Function
+
         ''' <summary>
-        ''' Defaults to 0 until set. With a positive strike, that makes the call side true and the
-        ''' put side false.
+        ''' Defaults to 0 until set. With a positive strike, that makes the call side false and the
+        ''' put side true.
         ''' </summary>
         Friend CurrentStockPrice As Decimal
 

@@ -229,7 +229,7 @@ Public Class SuperSubBaseAbstract
         'will first try the executing assembly
         If Not Reflection.Assembly.GetExecutingAssembly.GetType(e, False) Is Nothing Then
             Return Reflection.Assembly.GetExecutingAssembly.CreateInstance(e)
-        ElseIf Not Reflection.Assembly.GetEntryAssembly.GetType(e, False) Is Nothing Then
+        ElseIf Reflection.Assembly.GetEntryAssembly IsNot Nothing AndAlso Not Reflection.Assembly.GetEntryAssembly.GetType(e, False) Is Nothing Then
             Return Reflection.Assembly.GetEntryAssembly.CreateInstance(e)
         Else
             ' GetCallingAssembly is the assembly that called this method. CreateInstance returns
@@ -894,8 +894,9 @@ Public Class SuperSubBaseAbstract
 
     Public Sub ReadXml(reader As System.Xml.XmlReader) Implements System.Xml.Serialization.IXmlSerializable.ReadXml
         ' The whole state is carried as XML text in the single attribute "D", the same attribute
-        ' that WriteXml emits.
+        ' that WriteXml emits. The element is then read past, so the next content follows.
         LoadFromXMLPart(reader.GetAttribute("D"))
+        reader.Skip()
     End Sub
 
     Public Sub WriteXml(writer As System.Xml.XmlWriter) Implements System.Xml.Serialization.IXmlSerializable.WriteXml

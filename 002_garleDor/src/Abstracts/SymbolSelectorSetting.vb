@@ -26,7 +26,7 @@ Public Class SymbolSelectorSetting
 
     Public ReadOnly Property Filter As garleDor.Addin.SymbolSelectorInput.EnumFinalSymbolSelectionFilterType
         Get
-            If Input IsNot Nothing Then
+            If TypeOf Input Is SymbolSelectorInput Then
                 Return CType(Input, SymbolSelectorInput).Filter
             End If
             Return SymbolSelectorInput.EnumFinalSymbolSelectionFilterType.First

@@ -47,6 +47,7 @@ Public NotInheritable Class TickChain
 
     Public Sub New(e As TickRequest)
         Me.Symbol = e.Symbol
+        Me.MaxTicks = e.MaxTicks
     End Sub
 End Class
 

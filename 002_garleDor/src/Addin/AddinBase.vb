@@ -50,7 +50,7 @@ Public MustInherit Class AddinBase
         Dim iwatchLogo As New Windows.Media.ImageSourceConverter
         ' The pack URI resolves against the host application's resources, so it needs that file
         ' present there.
-        GetDefaultIcon = iwatchLogo.ConvertFromString("pack://application:,,/Resources/Graphics/GlobalIcon.png")
+        GetDefaultIcon = iwatchLogo.ConvertFromString("pack://application:,,,/Resources/Graphics/GlobalIcon.png")
     End Function
 
     ''' <summary>

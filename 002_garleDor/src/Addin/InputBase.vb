@@ -283,9 +283,10 @@ Public Class InputBase
                                     End Try
 
                                     ' Keeps the index within A to Z (65 to 90), so after z the
-                                    ' letters restart at a.
-                                    If iParameterCount + iAsc < 65 OrElse iParameterCount + iAsc > 90 Then
-                                        If iParameterCount > 90 Then
+                                    ' letters restart at a, doubled. An empty value leaves the
+                                    ' counter where it stepped back to.
+                                    If sValue <> Nothing AndAlso (iParameterCount + iAsc < 65 OrElse iParameterCount + iAsc > 90) Then
+                                        If iParameterCount + iAsc > 90 Then
                                             iColumn += 1
                                         End If
                                         iParameterCount = 0

@@ -193,7 +193,7 @@ Public Class HistQuoteDataBaseRequest : Inherits SubscriptionObject
         End Get
         Set(ByVal value As EnumBarTimeSpan)
             _ChartTimeSpan = value
-            NotifyChange("ChartTimeSpan")
+            NotifyChange(NameOf(Time_Span))
             RaiseEvent OnChartTimeSpanChanged(value)
         End Set
     End Property
@@ -417,11 +417,9 @@ Public Class HistoricalQuoteDataRequest : Inherits HistQuoteDataBaseRequest
     End Function
 
     Private Function GetIntraDayStartTime_AutoTimeSpan() As Date
-        ' The date and time are joined as text and turned back into a Date by the implicit
-        ' conversion, so parsing follows the current culture. The fixed " AM" suffix means the
-        ' chosen start time of day must be before noon. The date comes from local Today, not
-        ' Eastern time.
-        Return Today.Date.ToShortDateString & " " & If(IncludeExtendedHours, MarketMath.ExtendedHoursStartTime, MarketMath.IntraDayStartTime_TimeOfDay).ToString & " AM"
+        ' The start time of day is added to the date, whatever the culture. The date comes from
+        ' local Today, not Eastern time.
+        Return Today.Date.Add(If(IncludeExtendedHours, MarketMath.ExtendedHoursStartTime, MarketMath.IntraDayStartTime_TimeOfDay))
     End Function
 
     Friend Function GetStartTimeBasedOnChartTimeSpan() As Date

@@ -126,7 +126,7 @@ Public NotInheritable Class HistoricalDataPointChain
     End Function
     Public Function CanConvertToTimeinterval(e As HistQuoteDataBaseRequest.EnumBarInterval) As Boolean
         'datapoints can be consolidated into a higher value, but can not be broken down
-        Return CInt(BarInterval) <= 1
+        Return IntervalToTicks(BarInterval) <= IntervalToTicks(e)
     End Function
     Public Function ConvertTo(e As HistQuoteDataBaseRequest.EnumBarInterval) As HistoricalDataPointChain
         Dim n As New HistoricalDataPointChain
@@ -138,9 +138,10 @@ Public NotInheritable Class HistoricalDataPointChain
         n.UpdateIDInterval(e)
         n.ReIssueGUID()
         If CanConvertToTimeinterval(e) Then
-            'convert to timeinterval
-            For i As Integer = 0 To Data.Count - 1 Step e
-                n.Add(New HistoricalDataPoint(Data.Skip(i).Take(e).ToList))
+            'convert to timeinterval: each new bar takes as many bars as fit in its interval
+            Dim barsEach As Integer = CInt(IntervalToTicks(e) / IntervalToTicks(BarInterval))
+            For i As Integer = 0 To Data.Count - 1 Step barsEach
+                n.Add(New HistoricalDataPoint(Data.Skip(i).Take(barsEach).ToList))
             Next
         End If
         Return n
@@ -184,8 +185,8 @@ Public NotInheritable Class HistoricalDataPointChain
         Try
             If e.Volume < 0 Then e.Volume = 0
             ' Negative volume is clamped first because adding it to an unsigned total would
-            ' overflow.
-            totalVolume += e.Volume
+            ' overflow. Bars loaded by Load or AddRange leave the quotes' running total alone.
+            If Not _IsPopulating Then totalVolume += e.Volume
         Catch
         End Try
         Data.Enqueue(e)
@@ -261,12 +262,13 @@ Public NotInheritable Class HistoricalDataPointChain
     End Function
     Public Overrides Function Save() As XElement
         Dim e As XElement = MyBase.Save
-        Try
-            For Each q In Data
+        For Each q In Data
+            ' A failing bar, such as a Nothing one, is left out; the bars after it are still written.
+            Try
                 e.Add(q.Save())
-            Next
-        Catch
-        End Try
+            Catch
+            End Try
+        Next
         Return e
     End Function
     Public ReadOnly Property IsPopulating As Boolean

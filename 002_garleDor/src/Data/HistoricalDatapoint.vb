@@ -173,18 +173,17 @@ RET:
         ''' <remarks></remarks>
         Private Sub FromFastString(S As String)
             ' Fields are ordered date, open, high, low, close, volume, matching ToFastString;
-            ' splitting on commas assumes no written value contains a comma in the current
-            ' culture.
+            ' splitting on commas assumes the date contains no comma in the current culture. The
+            ' numbers are read in the invariant culture they are written in.
             Dim L() As String = S.Split(",")
-            ' Each assignment converts text implicitly and stops at the first failure, keeping the
-            ' fields already set; the date is parsed last, so a bad number leaves the date
-            ' unchanged.
+            ' Each assignment parses its text and stops at the first failure, keeping the fields
+            ' already set; the date is parsed last, so a bad number leaves the date unchanged.
             Try
-                _Open = L(1)
-                _High = L(2)
-                _Low = L(3)
-                _Close = L(4)
-                _Volume = L(5)
+                _Open = Double.Parse(L(1), Globalization.CultureInfo.InvariantCulture)
+                _High = Double.Parse(L(2), Globalization.CultureInfo.InvariantCulture)
+                _Low = Double.Parse(L(3), Globalization.CultureInfo.InvariantCulture)
+                _Close = Double.Parse(L(4), Globalization.CultureInfo.InvariantCulture)
+                _Volume = Long.Parse(L(5), Globalization.CultureInfo.InvariantCulture)
                 Me.Date = DateTime.Parse(L(0))
             Catch : End Try
 
@@ -195,9 +194,10 @@ RET:
         ''' <returns></returns>
         ''' <remarks></remarks>
         Private Function ToFastString() As String
-            ' The date and numbers use the current culture, so the text must be read back under a
-            ' culture that formats them the same way.
-            Return String.Join(",", Me.Date.ToString("G"), _Open, _High, _Low, _Close, _Volume)
+            ' The date uses the current culture, so the text must be read back under a culture that
+            ' formats it the same way; the numbers use the invariant culture, so a decimal comma
+            ' adds no field.
+            Return String.Format(Globalization.CultureInfo.InvariantCulture, "{0},{1},{2},{3},{4},{5}", Me.Date.ToString("G"), _Open, _High, _Low, _Close, _Volume)
         End Function
 
 

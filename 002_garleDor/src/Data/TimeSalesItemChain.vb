@@ -153,6 +153,7 @@ Namespace Data
 
         Public Overloads Sub Add(e As TimeSalesItem)
             Me.Data.Add(e)
+            LastAdded = Now
         End Sub
 
         Public Overloads Sub AddRange(e As IEnumerable(Of TimeSalesItem))
@@ -246,15 +247,15 @@ Namespace Data
         Public Overrides Function Save() As XElement
             Dim E As XElement = MyBase.Save()
 
-            Try
-                For Each i In Data
-                    ' A failing item ends the loop, but the element is still returned with the
-                    ' items written so far.
+            For Each i In Data
+                ' A failing item, such as a Nothing one, is left out; the items after it are
+                ' still written.
+                Try
                     E.Add(i.Save)
-                Next
-            Catch
+                Catch
 
-            End Try
+                End Try
+            Next
 
             Return E
         End Function
@@ -387,8 +388,8 @@ Namespace Data
         End Function
 
         Public Function IsHealthy() As Boolean Implements IReportHealth.IsHealthy
-            ' LastAdded starts one minute before Created, so the chain reports unhealthy until
-            ' LastAdded is set to a later time.
+            ' LastAdded starts one minute before Created, so the chain reports unhealthy until an
+            ' item is added.
             Return LastAdded > Created
         End Function
 

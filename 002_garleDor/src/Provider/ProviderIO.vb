@@ -233,10 +233,10 @@ Namespace Provider
         End Function
 
         Public Overridable Function GetCommissionFee(IsEntering As Boolean, Quantity As Integer) As Decimal
-            ' VB applies a bitwise Not here. With 0, Not gives -1 (True), so the quantity is
-            ' forced to 1 and the per-unit fee is charged only once. With -1, Not gives 0 and the
-            ' real quantity is kept.
-            If (Not FeesAreCalculatedPerShare) Then
+            ' Any nonzero flag, -1 from the constructor or 1, means per share and keeps the real
+            ' quantity. With 0 the quantity is forced to 1 and the per-unit fee is charged only
+            ' once.
+            If (Not CBool(FeesAreCalculatedPerShare)) Then
                 Quantity = 1
             End If
             ' Worked example: an entry fee of 0.01 per share, an entry base fee of 1.00 and 100

@@ -84,13 +84,13 @@ NotifyChange("Code")
     Public Property TreatWarningsAsErrors As Boolean
     Public Property LastChanged As DateTime
     Public Overrides Function IsValid() As Boolean
-        ApplyRules()
         Errors.Clear()
+        ApplyRules()
         Me.HasSyntaxErrors = False
         ' Comparing with Nothing also matches an empty string.
         If Code = Nothing Then
             Errors.Add("Script code is empty.")
-        ElseIf Not Code.Contains("return") Then
+        ElseIf Code.IndexOf("return", StringComparison.OrdinalIgnoreCase) < 0 Then
             Errors.Add("Code must contain 'return' and return true/false data type.")
             Me.HasSyntaxErrors = True
         End If

@@ -235,10 +235,9 @@ Namespace Scripting
                     Return New GenericResponse(Of CompilerResults)(r)
                 End If
                 With CType(GlobalScripts, IDictionary(Of String, Tuple(Of String, CompilerResults)))
-                    ' At most one entry per ItemGUID; the stored code is s.Code, while the
-                    ' compiled text is s.FinalExecutedCode.
-                    If .ContainsKey(s.ItemGUID) Then .Remove(s.ItemGUID)
-                    .Add(s.ItemGUID, New Tuple(Of String, CompilerResults)(s.Code, r))
+                    ' At most one entry per ItemGUID, replaced in one step; the stored code is
+                    ' s.Code, while the compiled text is s.FinalExecutedCode.
+                    .Item(s.ItemGUID) = New Tuple(Of String, CompilerResults)(s.Code, r)
                 End With
                 Return New GenericResponse(Of CompilerResults)(GlobalScripts(s.ItemGUID).Item2)
             Catch ex As Exception

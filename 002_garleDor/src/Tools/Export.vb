@@ -40,6 +40,7 @@ Public NotInheritable Class Export
             ' the k-th filter entry maps to the k-th value even though the values are not
             ' contiguous (0, 3, 4, 5). For example, index 2 maps to XML.
             Dim r As ExportArgument = ExportData(t, s.FileName, [Enum].GetValues(GetType(ExportFormats))(s.FilterIndex - 1))
+            s.Dispose()
             If r.CancelOrFailed Then
                 MsgBox("File not saved.", MsgBoxStyle.ApplicationModal Or MsgBoxStyle.Exclamation, "")
             Else
@@ -121,6 +122,7 @@ Public NotInheritable Class Export
                 cols.ColumnName = garleDor.Abstracts.SuperSubBaseAbstract.GetPropertyDisplayName(myList.First, cols.ColumnName)
             Next
             Dim ergb As ExportArgument = ExportData(t, s.FileName, [Enum].GetValues(GetType(ExportFormats))(s.FilterIndex - 1))
+            s.Dispose()
             If ergb.CancelOrFailed Then
                 MsgBox("File not saved.", MsgBoxStyle.ApplicationModal Or MsgBoxStyle.Exclamation, "")
             Else
@@ -150,12 +152,16 @@ Public NotInheritable Class Export
         ' no path returns a default argument and writes no file.
         If t Is Nothing OrElse FileNamePath = Nothing OrElse t.Rows.Count = 0 Then Return New ExportArgument()
         ' Every export path takes a DataSet. A table already in a DataSet brings all of its
-        ' sibling tables along: XML and Excel write every table in the set, while CSV writes only
-        ' Tables(0).
+        ' sibling tables along: XML and Excel write every table in the set. CSV writes a set's
+        ' first table only, so there the table goes alone in a set of its own.
         If t.DataSet Is Nothing Then
             Dim d As New DataSet()
             d.Tables.Add(t)
             Return ExportData(t.DataSet, FileNamePath, f)
+        ElseIf f = ExportFormats.CSV_Comma_Delimited OrElse f = ExportFormats.CSV_TAB_Delimited Then
+            Dim d As New DataSet()
+            d.Tables.Add(t.Copy)
+            Return ExportData(d, FileNamePath, f)
         Else
             Return ExportData(t.DataSet, FileNamePath, f)
         End If
@@ -240,11 +246,11 @@ Public NotInheritable Class Export
             For Each c In t1.Columns
                 ls.Add(c.ColumnName)
             Next
-            flb.AppendLine(String.Join(del, ls.ToArray))
+            flb.AppendLine(String.Join(del, ls.Select(Function(v) CsvField(v, del))))
 
             For Each r1 As DataRow In t1.Rows
-                ' String.Join calls ToString on each value, so DBNull becomes an empty field.
-                flb.AppendLine(String.Join(del, r1.ItemArray))
+                ' Each value is written as its text, so DBNull becomes an empty field.
+                flb.AppendLine(String.Join(del, r1.ItemArray.Select(Function(v) CsvField(v, del))))
             Next
             IO.File.WriteAllText(Path, flb.ToString)
         Catch ex As Exception
@@ -254,6 +260,16 @@ Public NotInheritable Class Export
         End Try
 
         Return r
+    End Function
+
+    ''' <summary>
+    ''' A value holding the delimiter, a quote or a line break is quoted, its quotes doubled; any
+    ''' other value is written as it is.
+    ''' </summary>
+    Private Shared Function CsvField(v As Object, del As String) As String
+        Dim s As String = Convert.ToString(v)
+        If s.IndexOfAny((del & """" & vbCrLf).ToCharArray) < 0 Then Return s
+        Return """" & s.Replace("""", """""") & """"
     End Function
 
     Private Shared Function ExportToHTML(d As DataSet, Path As String) As ExportArgument
@@ -401,13 +417,11 @@ Public NotInheritable Class Export
                 If xlWorkbook IsNot Nothing Then xlWorkbook.Close(False)
             Catch
             End Try
-            xlWorkbook = Nothing
 
             Try
                 xlApplication.Quit()
             Catch
             End Try
-            xlApplication = Nothing
 
             '
             ' Release COM references in a loop to make sure all of the
@@ -427,6 +441,8 @@ Public NotInheritable Class Export
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(xlApplication)
             Catch
             End Try
+            xlWorkbook = Nothing
+            xlApplication = Nothing
 
             ' Waits for finalizers already queued, including those of released COM wrappers.
             GC.WaitForPendingFinalizers()

@@ -147,7 +147,7 @@ Public NotInheritable Class ToolSet
     Public Shared Function GetImage(e As String) As Object
 
         ' The name is resolved under Resources/Graphics in the application's pack resources.
-        Return New ImageSourceConverter().ConvertFromString(String.Format("pack://application:,,/Resources/Graphics/{0}", e))
+        Return New ImageSourceConverter().ConvertFromString(String.Format("pack://application:,,,/Resources/Graphics/{0}", e))
 
     End Function
 

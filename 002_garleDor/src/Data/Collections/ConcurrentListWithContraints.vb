@@ -173,9 +173,9 @@ Public Class OwnershipbasedDictionary(Of O)
         Return GetCompositeKey(A, B.Key)
     End Function
     Private Function GetCompositeKey(A As String, B As String) As String
-        ' The composite key is plain concatenation, so key "ord" with owner "A1" is stored under
-        ' "ordA1".
-        Return A & B
+        ' The key's length leads, so key "ord" with owner "A1" is stored under "3:ordA1" and key
+        ' "or" with owner "dA1" under "2:ordA1".
+        Return Len(A) & ":" & A & B
     End Function
     ''' <summary>
     ''' Returns true if the key combination returns an element.
@@ -437,7 +437,8 @@ Public Class GSObservableCollection(Of T As BaseAbstract)
     Private Property ItemsAdding As System.Collections.Concurrent.ConcurrentQueue(Of T)
         Get
             If _ItemsAdding Is Nothing Then
-                _ItemsAdding = New System.Collections.Concurrent.ConcurrentQueue(Of T)
+                ' Only the first of two threads creating it at once stores its queue.
+                Threading.Interlocked.CompareExchange(_ItemsAdding, New System.Collections.Concurrent.ConcurrentQueue(Of T), Nothing)
             End If
             Return _ItemsAdding
         End Get
@@ -497,10 +498,10 @@ Public Class GSObservableCollection(Of T As BaseAbstract)
         Try
             Try
 
-                ' ToList takes a snapshot so removing from Items does not change the sequence
-                ' being enumerated.
+                ' ToList takes a snapshot so removing does not change the sequence being
+                ' enumerated. Each removal raises CollectionChanged.
                 For Each iItem In Items.Where(Function(e) e IsNot Nothing AndAlso e.MarkedForRemoval).ToList
-                    Items.Remove(iItem)
+                    MyBase.Remove(iItem)
                 Next
                 ItemMarkedForRemoval = False
             Catch

@@ -144,7 +144,8 @@ Public Class LinxServiceConfigurationBase
 
     ''' <summary>
     ''' Only NetTcpBinding gets a TCP binding. BasicHttp and BasicHttps both produce a
-    ''' BasicHttpBinding, where MaxConnections is not applied.
+    ''' BasicHttpBinding, where MaxConnections is not applied; BasicHttps's has transport security
+    ''' for its https address.
     ''' </summary>
     Public Function CreateBinding(e As EnumBindingType) As Binding
         If e = EnumBindingType.NetTcpBinding Then
@@ -161,7 +162,7 @@ Public Class LinxServiceConfigurationBase
             ' An object travels as its saved XML in one attribute, longer than the default quotas.
             tBinding.ReaderQuotas = Xml.XmlDictionaryReaderQuotas.Max
         Else
-            CreateBinding = New BasicHttpBinding
+            CreateBinding = New BasicHttpBinding(If(e = EnumBindingType.BasicHttps, BasicHttpSecurityMode.Transport, BasicHttpSecurityMode.None))
             Dim tBinding As BasicHttpBinding = CType(CreateBinding, BasicHttpBinding)
             tBinding.MaxBufferPoolSize = MaxBufferPoolSize
             tBinding.MaxBufferSize = MaxBufferSize
