@@ -106,7 +106,7 @@ Public Class Form1
             .orderedQuantity = 1
             .accountID = AccountBase.GetPracticeAccountIDShared
         End With
-        Dim _timer = Now
+        Dim placedAt = Now
         ' On error, only the first problem is shown and nothing else runs.
         TradeOrder = LinxClient1.Order.PlaceOrder(Order)
         If TradeOrder.HasErrors Then
@@ -119,18 +119,18 @@ Public Class Form1
 
         'Wait for a limit order to be executed.
         Dim orderlist = LinxClient1.Order.GetOrderList(Order.accountID)
-        Dim ordervm As OrderList = Nothing
-        While ordervm Is Nothing AndAlso Now.Subtract(_timer).TotalSeconds < 30
+        Dim executedOrder As OrderList = Nothing
+        While executedOrder Is Nothing AndAlso Now.Subtract(placedAt).TotalSeconds < 30
             orderlist = LinxClient1.Order.GetOrderList(Order.accountID)
             ' Blocks the UI thread, polling every 500 ms. The loop ends when the list holds an
             ' executed order that enters a trade, or 30 seconds after the order was placed. That
             ' match can be any such order in the account, not just the one placed above.
             ' LastOrDefault takes the last match in list order.
-            ordervm = (From OrderinList In orderlist Where (OrderinList.orderStatus = OrderBase.EnumOrderStatus.Executed AndAlso OrderinList.IsEnteringTrade()) Select OrderinList).LastOrDefault
+            executedOrder = (From OrderinList In orderlist Where (OrderinList.orderStatus = OrderBase.EnumOrderStatus.Executed AndAlso OrderinList.IsEnteringTrade()) Select OrderinList).LastOrDefault
             Threading.Thread.Sleep(500)
         End While
-        If ordervm IsNot Nothing Then
-            MessageBox.Show("Order Status " + ordervm.orderStatus.ToString)
+        If executedOrder IsNot Nothing Then
+            MessageBox.Show("Order Status " + executedOrder.orderStatus.ToString)
         Else
             MessageBox.Show("There is no executed orders at this time.")
         End If
@@ -173,8 +173,6 @@ Public Class Form1
 
     Private Sub btnGetAccounts_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGetAccounts.Click
         Dim accounts = LinxClient1.Account.GetAccounts()
-        Dim result As String
-        Dim stringbuilder As New Text.StringBuilder()
         If accounts.Count = 0 Then
             MessageBox.Show("No Accounts exist")
             Return
@@ -196,14 +194,14 @@ Public Class Form1
         id.Add("Previously Captured Order ID #2")
         id.Add("Previously Captured Order ID #etc")
 
-        Dim accountPositions = LinxClient1.Order.GetAccountPositionsPerAccountID("00000000")
+        Dim accountPositions = LinxClient1.Order.GetAccountPositionsPerAccountID(AccountBase.GetPracticeAccountIDShared)
         If accountPositions.Count = 0 Then
             MessageBox.Show("No account positions found.")
             Exit Sub
         End If
 
-        For Each account In accountPositions
-            If account IsNot Nothing Then
+        For Each position In accountPositions
+            If position IsNot Nothing Then
                 'Do something with the account positions
             End If
 
@@ -222,10 +220,10 @@ Public Class Form1
         Dim quotedata = LinxClient1.Data.OHLC("AAPL", HistQuoteDataBaseRequest.EnumBarInterval._5_Minute, Now)
         ' Builds yesterday at 9:30 AM by joining strings. CDate then parses the result with the
         ' current culture's date format.
-        Dim quotedata2 = LinxClient1.Data.OHLC("AAPL", HistQuoteDataBaseRequest.EnumBarInterval._5_Minute, CDate(Now.AddDays(-1).ToShortDateString + " 9:30:00 AM"))
+        Dim quotedataFromYesterday = LinxClient1.Data.OHLC("AAPL", HistQuoteDataBaseRequest.EnumBarInterval._5_Minute, CDate(Now.AddDays(-1).ToShortDateString + " 9:30:00 AM"))
         ' The Count > 17 test keeps the Skip counts below at zero or more. With 78 bars, the
         ' last-17 query skips 61 and the last-4 query skips 74.
-        If quotedata.IsDataReady AndAlso quotedata2.IsDataReady AndAlso quotedata.Data.Count > 17 Then
+        If quotedata.IsDataReady AndAlso quotedataFromYesterday.IsDataReady AndAlso quotedata.Data.Count > 17 Then
             MessageBox.Show(String.Format("Number of Bars {0}", quotedata.Data.Count))
             For Each bar In quotedata.Data
                 ' OK shows the next bar and Cancel stops the walk. Every bar otherwise costs one
@@ -273,15 +271,15 @@ Public Class Form1
     End Sub
 
     Private Sub btnCancelORders_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancelORders.Click
-        Dim GetOrderList = LinxClient1.Order.GetOrderList("00000000")
-        For Each order In GetOrderList
+        Dim orderlist = LinxClient1.Order.GetOrderList(AccountBase.GetPracticeAccountIDShared)
+        For Each order In orderlist
             ' Cancels one order at a time, and only those whose CanCancel is true.
             If order.CanCancel Then
                 LinxClient1.Order.CancelOrderInOrderList(order)
             End If
 
         Next
-        GetOrderList = Nothing
+        orderlist = Nothing
     End Sub
 
     Private Sub btnCancelAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancelAll.Click
@@ -293,9 +291,9 @@ Public Class Form1
         Dim accountId As String = AccountBase.GetPracticeAccountIDShared
         Dim orderlist = LinxClient1.Order.GetOrderList(accountId)
         ' Counts an order as executed when its executedPrice is above zero, whatever its status.
-        Dim DonePositions = (From o In orderlist Where o.executedPrice > 0).ToList
-        If DonePositions.Count > 0 Then
-            MessageBox.Show(String.Format("{0} Total executed orders.", DonePositions.Count))
+        Dim executedOrders = (From o In orderlist Where o.executedPrice > 0).ToList
+        If executedOrders.Count > 0 Then
+            MessageBox.Show(String.Format("{0} Total executed orders.", executedOrders.Count))
             Exit Sub
         End If
         MessageBox.Show("There are no executed orders at this time.")
@@ -304,9 +302,9 @@ Public Class Form1
     Private Sub btnGetCanceledOrders_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGetCanceledOrders.Click
         Dim accountId As String = AccountBase.GetPracticeAccountIDShared
         Dim orderlist = LinxClient1.Order.GetOrderList(accountId)
-        Dim donepositions = (From o In orderlist Where o.IsCancelled()).ToList
-        If donepositions.Count > 0 Then
-            MessageBox.Show(String.Format("{0} Total cancelled orders", donepositions.Count))
+        Dim cancelledOrders = (From o In orderlist Where o.IsCancelled()).ToList
+        If cancelledOrders.Count > 0 Then
+            MessageBox.Show(String.Format("{0} Total cancelled orders", cancelledOrders.Count))
             Exit Sub
         End If
         MessageBox.Show("There is no cancelled orders at this time.")
@@ -346,13 +344,13 @@ Public Class Form1
         End If
         ' Changes the Parent, TakeProfit and StopLoss points in memory only. Nothing here places
         ' or saves the order. Each lookup takes the first point of its type and may be Nothing.
-        Dim childorder = (From x In order.Orders Where x.OrderPointType = OrderBase.EnumOrderPointType.Parent).FirstOrDefault
+        Dim parentOrder = (From x In order.Orders Where x.OrderPointType = OrderBase.EnumOrderPointType.Parent).FirstOrDefault
         Dim TakeProfitorder = (From x In order.Orders Where x.OrderPointType = OrderBase.EnumOrderPointType.TakeProfit).FirstOrDefault
         Dim StoplossOrder = (From x In order.Orders Where x.OrderPointType = OrderBase.EnumOrderPointType.StopLoss).FirstOrDefault
 
-        If childorder IsNot Nothing Then
-            childorder.priceType = OrderBase.EnumPriceType.Limit
-            childorder.limitPrice = 59.6!
+        If parentOrder IsNot Nothing Then
+            parentOrder.priceType = OrderBase.EnumPriceType.Limit
+            parentOrder.limitPrice = 59.6!
         End If
 
         If StoplossOrder IsNot Nothing Then
@@ -403,8 +401,8 @@ Public Class Form1
 
 
     Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
-        Dim reponse = LinxClient1.LoadAddinsIntoMemory
-        If reponse.Errors.Any Then
+        Dim response = LinxClient1.LoadAddinsIntoMemory
+        If response.Errors.Any Then
             'Handle the errors
         Else
             'Execute code here after a success
