@@ -228,8 +228,8 @@ Public NotInheritable Class HistoricalDataPointChain
                 'point in time chain is entirely within dates
                 AddRange(p.Data)
             Else
-                AddRange(p.Data.ToList.Where(Function(k) k IsNot Nothing AndAlso CDate(k.Date) >=
-                                             starting AndAlso CDate(k.Date) <= ending).ToList) 'add the points between the starting and ending dates
+                AddRange(p.Data.ToList.Where(Function(k) k IsNot Nothing AndAlso k.Date >=
+                                             starting AndAlso k.Date <= ending).ToList) 'add the points between the starting and ending dates
             End If
         End If
     End Sub

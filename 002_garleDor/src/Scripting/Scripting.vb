@@ -44,7 +44,7 @@ Namespace Scripting
             e.TypeAssembly = ScriptInputUnconnected.GetType.Assembly
 
             If e.CodeChanged AndAlso TypeOf (i) Is Addin.ScriptInputBase Then _
-                 DirectCast(CObj(i), Addin.ScriptInputBase).Debugger_ClearFlag_HasAlreadyAttachedOnceThisSession()
+                 DirectCast(i, Addin.ScriptInputBase).Debugger_ClearFlag_HasAlreadyAttachedOnceThisSession()
 
             Return GetConditionResultFinal(e, ScriptInputUnconnected)
         End Function
@@ -81,7 +81,7 @@ Namespace Scripting
             e.TypeAssembly = ScriptInputUnconnected.GetType.Assembly
 
             If e.CodeChanged AndAlso TypeOf (ScriptInputUnconnected) Is Addin.ScriptInputBase Then _
-                 DirectCast(CObj(ScriptInputUnconnected), Addin.ScriptInputBase).Debugger_ClearFlag_HasAlreadyAttachedOnceThisSession()
+                 DirectCast(ScriptInputUnconnected, Addin.ScriptInputBase).Debugger_ClearFlag_HasAlreadyAttachedOnceThisSession()
 
             Return GetConditionResultFinal(e, ScriptInputUnconnected)
         End Function
@@ -227,7 +227,7 @@ Namespace Scripting
             Try
                 Dim Compiler As New A.RD()
 
-                r = CType(Compiler.CompileAssemblyFromSource(s.CodeType, ProviderOptions, oP, s.FinalExecutedCode), CompilerResults)
+                r = Compiler.CompileAssemblyFromSource(s.CodeType, ProviderOptions, oP, s.FinalExecutedCode)
                 ' A syntax check always compiles fresh and returns before the cache is written, so
                 ' checking never replaces a cached assembly.
                 If r Is Nothing OrElse CheckSynTaxCode Then

@@ -24,7 +24,7 @@ Public NotInheritable Class Export
         Dim s As New System.Windows.Forms.SaveFileDialog()
         Dim f As ExportFormats
         Dim fs As String = Nothing
-        CType([Enum].GetNames(GetType(ExportFormats)).ToList, List(Of String)).ForEach(Sub(n)
+        [Enum].GetNames(GetType(ExportFormats)).ToList.ForEach(Sub(n)
                                                                                             ' In VB, a string compared with Nothing also equals
                                                                                             ' "". So the separator goes only between entries,
                                                                                             ' never before the first one.
@@ -83,7 +83,7 @@ Public NotInheritable Class Export
         Dim s As New System.Windows.Forms.SaveFileDialog()
         Dim f As ExportFormats
         Dim fs As String = Nothing
-        CType([Enum].GetNames(GetType(ExportFormats)).ToList, List(Of String)).ForEach(Sub(n)
+        [Enum].GetNames(GetType(ExportFormats)).ToList.ForEach(Sub(n)
                                                                                             If fs <> Nothing Then fs &= "|"
                                                                                             f = CType([Enum].Parse(GetType(ExportFormats), n), ExportFormats)
                                                                                             fs &= $"{n} File (*.{GetExtension(f)})|*.{GetExtension(f)}"
@@ -93,12 +93,12 @@ Public NotInheritable Class Export
 
 
             ' put into a function and get Objects instead of datatable
-            Dim o As System.Collections.IEnumerable = CType(g.ItemsSource, IEnumerable)
+            Dim o As System.Collections.IEnumerable = g.ItemsSource
 
             Dim t As New DataTable()
 
             Dim myList As New List(Of Object)
-            For Each lo In CType(o, IEnumerable)
+            For Each lo In o
                 myList.Add(lo)
             Next
 

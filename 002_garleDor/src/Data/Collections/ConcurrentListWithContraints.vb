@@ -346,7 +346,7 @@ Public Class LimitedConcurrentQueue(Of T)
             ' LastRequest stays at DateTime.MinValue until TimeStampRequest runs, so any non-zero
             ' timeout reports True before the first stamp. With a 30-second timeout and a stamp 31
             ' seconds ago, this returns True.
-            If CDbl(Now.Subtract(LastRequest).TotalMilliseconds) > CDbl(t.TotalMilliseconds) Then
+            If Now.Subtract(LastRequest).TotalMilliseconds > t.TotalMilliseconds Then
                 Return True
             End If
         End If
@@ -374,11 +374,11 @@ Public Class LimitedConcurrentQueue(Of T)
     Public Function FrequencyIsValid() As Boolean
 
         ' LastUpdate starts at DateTime.MinValue, so this is True before anything is added.
-        Return Now.Subtract(LastUpdate).TotalMilliseconds > CDbl(Frequency.TotalMilliseconds)
+        Return Now.Subtract(LastUpdate).TotalMilliseconds > Frequency.TotalMilliseconds
 
     End Function
     Public Sub SetFrequency(e As TimeSpan)
-        Me.Frequency = If(CDbl(e.TotalMilliseconds) > CDbl(Frequency.TotalMilliseconds), e, Frequency)
+        Me.Frequency = If(e.TotalMilliseconds > Frequency.TotalMilliseconds, e, Frequency)
     End Sub
 End Class
 ''' <summary>
