@@ -37,8 +37,7 @@ Namespace Data
 
             ' Every value comes back as a String, whatever type was assigned; an unknown name
             ' returns False.
-            Dim returnval As Boolean = dictionary.TryGetValue(binder.Name, result)
-            Return returnval
+            Return dictionary.TryGetValue(binder.Name, result)
         End Function
         ''' <summary>
         ''' Always succeeds: an existing name is overwritten and a new one is added. Assigning

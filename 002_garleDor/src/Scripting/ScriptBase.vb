@@ -115,7 +115,7 @@ NotifyChange("Code")
     ''' The same list is emitted as C# using lines or VB Imports lines.
     ''' </summary>
     Private Function ScriptImportString() As List(Of String)
-        Dim [imports] As New List(Of String) From
+        Return New List(Of String) From
             {"garleDor.Abstracts",
             "garleDor.Addin",
             "garleDor.Attributes",
@@ -124,7 +124,6 @@ NotifyChange("Code")
             "garleDor.Tools",
             "garleDor.Data",
             "System"}
-        Return [imports]
     End Function
 
     Public Sub New()
