@@ -18,7 +18,7 @@ Public Class ScriptBase
 
     Public Function IsDebugMode() As Boolean
         ' Any nonzero Runtime_Mode counts as debug.
-        Return Me.Runtime_Mode <> 0
+        Return Me.Runtime_Mode <> Addin.AddInConnectionBase.EnumRuntimeMode.Normal
     End Function
 
     Public ReadOnly Property FinalExecutedCode As String

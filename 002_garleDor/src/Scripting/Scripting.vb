@@ -314,7 +314,7 @@ Namespace Scripting
                     With rs
                         .Code = IO.File.ReadAllText(fullPath)
                         ' .cs maps to code type 1, .vb to 2.
-                        .CodeType = If(fullPath.ToLower.EndsWith(".cs"), 1, 2)
+                        .CodeType = If(fullPath.ToLower.EndsWith(".cs"), ScriptBase.EnumScriptingCodeType.CSharp, ScriptBase.EnumScriptingCodeType.VB)
                         .ExecutionType = ScriptBase.EnumExecutionType.Full_Code
                         ' Every DLL in the source's folder becomes a reference.
                         If System.IO.Directory.GetFiles(di.Directory.FullName, "*.dll").Any Then _
