@@ -20,7 +20,7 @@ Public NotInheritable Class HistoricalDataPointChain
     Private LastAdded As Date = Now.AddMinutes(-1)
     Public Sub New(t As DataTable, DatapointMapping As Dictionary(Of HistoricalDataPoint.EnumHistoricalDatapointFields, Integer))
         'load data from a datatable
-        'to prevent CSC-37 corrupting data in the historical datapoints 
+        'to prevent corrupting data in the historical datapoints 
         Dim h As HistoricalDataPoint = New HistoricalDataPoint
         For Each drv As Object In t.Rows
             ' A fresh point per row keeps rows from sharing one instance.
@@ -236,7 +236,6 @@ Public NotInheritable Class HistoricalDataPointChain
 
     Public Sub Update(e As HistoricalDataPointChain)
         'this sub will not work with an apps quotedata
-        'APP-21
         Subscribe(e.DataOwnerKey)
         ' The source's points replace the current ones. Clear raises BeforeClear and AfterClear
         ' before the copy begins.
