@@ -449,14 +449,14 @@ Namespace Provider
         ''' Not started when constructed. Start, StartIfNotRunning or Restart must run before
         ''' elapsed time counts.
         ''' </summary>
-        Private TimeStart As New Stopwatch
+        Private _Stopwatch As New Stopwatch
 
         Public Sub Start()
-            TimeStart.Start()
+            _Stopwatch.Start()
         End Sub
 
         Public Sub StartIfNotRunning()
-            If (Not TimeStart.IsRunning) Then
+            If (Not _Stopwatch.IsRunning) Then
                 Start()
             End If
         End Sub
@@ -471,15 +471,15 @@ Namespace Provider
         End Sub
 
         Public Sub Reset()
-            TimeStart.Reset()
+            _Stopwatch.Reset()
         End Sub
 
         Public Sub [Stop]()
-            TimeStart.Stop()
+            _Stopwatch.Stop()
         End Sub
 
         Public Sub Restart()
-            TimeStart.Restart()
+            _Stopwatch.Restart()
         End Sub
 
         Public Sub SleepIfRequired(s As ProviderServicesMapDetail)
@@ -488,12 +488,12 @@ Namespace Provider
             '  regardless of the Service(Service Request) 
             '       One the very first one; rate limit is ignored. On successive requests (and all previous requests have already received a response
             '  even if it's negative; delay will be performed if the time hasn't yet elapsed since the last response or fullfillment of alloted time
-            Dim ms = Math.Max(0, Me.RateLimit.TotalMilliseconds - TimeStart.ElapsedMilliseconds)
+            Dim ms = Math.Max(0, Me.RateLimit.TotalMilliseconds - _Stopwatch.ElapsedMilliseconds)
 
             ' This method never resets the stopwatch. The caller must Restart it after each
             ' request, or later calls see a growing elapsed time and stop waiting. A stopwatch
             ' that was never started reads 0, so the full limit is slept.
-            If (TimeStart.ElapsedMilliseconds < Me.RateLimit.TotalMilliseconds) Then
+            If (_Stopwatch.ElapsedMilliseconds < Me.RateLimit.TotalMilliseconds) Then
                 ' ms is a Double and CInt rounds it to the nearest whole millisecond.
                 Thread.Sleep(CInt(ms))
             End If

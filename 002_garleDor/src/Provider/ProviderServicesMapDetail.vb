@@ -124,7 +124,7 @@ Namespace Provider
 
 #Region "   Rate Limit  "
 
-        Private TimeStart As New Stopwatch
+        Private _Stopwatch As New Stopwatch
 
 
         ''' <summary>
@@ -138,7 +138,7 @@ Namespace Provider
             ' 200 ms gives False. A stopwatch that was never started reads 0 elapsed, so a nonzero
             ' limit blocks until Start is called.
             If Disabled Then Return False
-            If TimeStart.Elapsed.TotalMilliseconds > RateLimit.TotalMilliseconds Then
+            If _Stopwatch.Elapsed.TotalMilliseconds > RateLimit.TotalMilliseconds Then
                 Return True
             End If
 
@@ -149,11 +149,11 @@ Namespace Provider
 
 
         Public Sub Start()
-            TimeStart.Start()
+            _Stopwatch.Start()
         End Sub
 
         Public Sub StartIfNotRunning()
-            If Not TimeStart.IsRunning Then Start()
+            If Not _Stopwatch.IsRunning Then Start()
         End Sub
 
         ''' <summary>
@@ -161,15 +161,15 @@ Namespace Provider
         ''' CanExecute then stays False until Start or Restart is called.
         ''' </summary>
         Public Sub Reset()
-            TimeStart.Reset()
+            _Stopwatch.Reset()
         End Sub
 
         Public Sub [Stop]()
-            TimeStart.Stop()
+            _Stopwatch.Stop()
         End Sub
 
         Public Sub Restart()
-            TimeStart.Restart()
+            _Stopwatch.Restart()
         End Sub
 
 
