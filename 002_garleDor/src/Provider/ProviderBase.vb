@@ -9,7 +9,7 @@ Imports garleDor.Interfaces
 Imports garleDor.Provider.Security
 Imports garleDor.Response
 Imports Account = garleDor.Abstracts.Account
-Imports ListOrderBook = garleDor.Abstracts.LimitOrderBook
+Imports LimitOrderBook = garleDor.Abstracts.LimitOrderBook
 
 Namespace Provider
 
@@ -274,7 +274,7 @@ Namespace Provider
             Return Nothing
         End Function
 
-        Public Overridable Function RequestStreamingLimitOrderBook(l As IEnumerable(Of ListOrderBook)) As ProviderDataResponse(Of IEnumerable(Of StreamingObject(Of ListOrderBook)))
+        Public Overridable Function RequestStreamingLimitOrderBook(l As IEnumerable(Of LimitOrderBook)) As ProviderDataResponse(Of IEnumerable(Of StreamingObject(Of LimitOrderBook)))
             Return Nothing
         End Function
 
