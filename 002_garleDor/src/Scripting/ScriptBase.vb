@@ -114,7 +114,7 @@ NotifyChange("Code")
     ''' <summary>
     ''' The same list is emitted as C# using lines or VB Imports lines.
     ''' </summary>
-    Private Function ScriptImportString() As List(Of String)
+    Private Function ScriptImportNames() As List(Of String)
         Return New List(Of String) From
             {"garleDor.Abstracts",
             "garleDor.Addin",
@@ -234,14 +234,14 @@ NotifyChange("Code")
     ''' Any other CodeType, including Select, yields Nothing.
     ''' </summary>
     Private Function GetFinalScriptText() As String
-        Dim ImportString As List(Of String)
-        ImportString = Me.ScriptImportString()
+        Dim ImportNames As List(Of String)
+        ImportNames = Me.ScriptImportNames()
         Dim s As String = Nothing
         Select Case Me.CodeType
         Case EnumScriptingCodeType.CSharp
 
             'colect import string
-            For Each ImportI In ImportString
+            For Each ImportI In ImportNames
                 s &= String.Format("using {0};", ImportI) & vbCrLf
             Next
             'add main function entry point
@@ -256,7 +256,7 @@ NotifyChange("Code")
         Case EnumScriptingCodeType.VB
 
             'colect import string
-            For Each ImportI In ImportString
+            For Each ImportI In ImportNames
                 s &= String.Format("Imports {0}", ImportI) & vbCrLf
             Next
 
@@ -269,7 +269,7 @@ NotifyChange("Code")
             s &= "End Class" & vbCrLf
 
         End Select
-        ImportString = Nothing
+        ImportNames = Nothing
         Return s
 
     End Function
@@ -291,9 +291,9 @@ NotifyChange("Code")
                 For Each Ext In exts
                     Try
                         Dim fi As New IO.FileInfo(r.PathToAssembly)
-                        Dim ts As IO.FileInfo = fi.Directory.GetFiles.FirstOrDefault(Function(i) i.Name.EndsWith(Ext))
-                        If Not ts Is Nothing Then
-                            IO.File.Delete(ts.FullName)
+                        Dim sourceFile As IO.FileInfo = fi.Directory.GetFiles.FirstOrDefault(Function(i) i.Name.EndsWith(Ext))
+                        If Not sourceFile Is Nothing Then
+                            IO.File.Delete(sourceFile.FullName)
                         End If
                     Catch ex As Exception
 

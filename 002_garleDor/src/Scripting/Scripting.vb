@@ -54,12 +54,12 @@ Namespace Scripting
             If s = Nothing Then Return s
             ' Local time; the C# marker gets a space after "//", the Visual Basic marker gets
             ' none.
-            Dim tstmp As String = System.DateTime.Now.ToShortDateString & " " & System.DateTime.Now.ToLongTimeString
-            Dim Outstr As String
-            Outstr = "//{TimeStamp}"
-            If s.Contains(Outstr) Then s = s.Replace(Outstr, "// " & tstmp)
-            Outstr = "''{TimeStamp}"
-            If s.Contains(Outstr) Then s = s.Replace(Outstr, "''" & tstmp)
+            Dim stamp As String = System.DateTime.Now.ToShortDateString & " " & System.DateTime.Now.ToLongTimeString
+            Dim marker As String
+            marker = "//{TimeStamp}"
+            If s.Contains(marker) Then s = s.Replace(marker, "// " & stamp)
+            marker = "''{TimeStamp}"
+            If s.Contains(marker) Then s = s.Replace(marker, "''" & stamp)
             Return s
         End Function
 
@@ -150,10 +150,10 @@ Namespace Scripting
 
             ' The cache is searched by code match over every entry, not by ItemGUID, so an
             ' identical script saved under another GUID reuses that entry's compiled results.
-            Dim dic = GlobalScripts.FirstOrDefault(Function(g) s.IsCodeMatch(g.Value.Item1, g.Value.Item2)).Value
+            Dim cached = GlobalScripts.FirstOrDefault(Function(g) s.IsCodeMatch(g.Value.Item1, g.Value.Item2)).Value
 
-            If CheckSynTaxCode = False AndAlso dic IsNot Nothing Then _
-                Return New GenericResponse(Of CompilerResults)(dic.Item2)
+            If CheckSynTaxCode = False AndAlso cached IsNot Nothing Then _
+                Return New GenericResponse(Of CompilerResults)(cached.Item2)
 
             Dim oP As New CompilerParameters() With {
                 .GenerateInMemory = s.OutputAssembly = Nothing AndAlso Not s.IncludeDebugInformation,
