@@ -121,14 +121,14 @@ Public NotInheritable Class Export
             For Each cols As DataColumn In t.Columns
                 cols.ColumnName = garleDor.Abstracts.SuperSubBaseAbstract.GetPropertyDisplayName(myList.First, cols.ColumnName)
             Next
-            Dim ergb As ExportArgument = ExportData(t, s.FileName, [Enum].GetValues(GetType(ExportFormats))(s.FilterIndex - 1))
+            Dim result As ExportArgument = ExportData(t, s.FileName, [Enum].GetValues(GetType(ExportFormats))(s.FilterIndex - 1))
             s.Dispose()
-            If ergb.CancelOrFailed Then
+            If result.CancelOrFailed Then
                 MsgBox("File not saved.", MsgBoxStyle.ApplicationModal Or MsgBoxStyle.Exclamation, "")
             Else
                 MsgBox("File saved.", MsgBoxStyle.ApplicationModal Or MsgBoxStyle.Information, "")
             End If
-            Return ergb
+            Return result
 
 
         Else
@@ -457,14 +457,14 @@ Public NotInheritable Class Export
             For Each c As DataColumn In t.Columns
                 ' CreateElement is outside the Try, so a column name that is not a valid XML name
                 ' throws to the caller.
-                Dim xx As XmlElement = x.OwnerDocument.CreateElement(c.ColumnName)
+                Dim cell As XmlElement = x.OwnerDocument.CreateElement(c.ColumnName)
                 Try
                     ' CStr throws on DBNull, so a null cell becomes an empty element.
-                    xx.InnerText = CStr(r.Item(c.ColumnName))
+                    cell.InnerText = CStr(r.Item(c.ColumnName))
                 Catch ex As Exception
-                    xx.InnerText = ""
+                    cell.InnerText = ""
                 End Try
-                x.AppendChild(xx)
+                x.AppendChild(cell)
             Next
         Next
         Return x

@@ -173,19 +173,19 @@ Public NotInheritable Class ToolSet
 
     Public Shared Function LoadXML(localresource As String, a As System.Reflection.Assembly) As XDocument
 
-        Dim a1 As System.IO.Stream
+        Dim stream As System.IO.Stream
         ' The full manifest resource name is needed; an unknown name returns Nothing.
-        a1 = a.GetManifestResourceStream(localresource)
+        stream = a.GetManifestResourceStream(localresource)
 
-        If a1 Is Nothing Then
+        If stream Is Nothing Then
             Return Nothing
         Else
-            Dim reader As XmlReader = XmlReader.Create(a1)
-            Dim XMLSearchProviders_Local As XDocument = XDocument.Load(reader)
+            Dim reader As XmlReader = XmlReader.Create(stream)
+            Dim document As XDocument = XDocument.Load(reader)
             reader.Close()
-            a1.Close()
-            a1 = Nothing
-            Return XMLSearchProviders_Local
+            stream.Close()
+            stream = Nothing
+            Return document
         End If
 
     End Function
@@ -193,12 +193,12 @@ Public NotInheritable Class ToolSet
     Public Shared Function LoadXML(localresource As String) As XDocument
 
         ' Unlike the assembly overload, a missing resource does not give a Nothing result here.
-        Dim a As System.IO.Stream = Application.GetResourceStream(New Uri(localresource, UriKind.Relative)).Stream
-        Dim reader As XmlReader = XmlReader.Create(a)
-        Dim XMLSearchProviders_Local As XDocument = XDocument.Load(reader)
+        Dim stream As System.IO.Stream = Application.GetResourceStream(New Uri(localresource, UriKind.Relative)).Stream
+        Dim reader As XmlReader = XmlReader.Create(stream)
+        Dim document As XDocument = XDocument.Load(reader)
         reader.Close()
-        a.Close()
-        Return XMLSearchProviders_Local
+        stream.Close()
+        Return document
 
     End Function
 
@@ -368,8 +368,8 @@ Public NotInheritable Class ToolSet
         u = WebUtility.HtmlDecode(u)
 
         ' Decode the Encoded string
-        Dim SourceUri = Convert.FromBase64String(u)
-        u = Text.Encoding.UTF8.GetString(SourceUri, 0, SourceUri.Length)
+        Dim bytes = Convert.FromBase64String(u)
+        u = Text.Encoding.UTF8.GetString(bytes, 0, bytes.Length)
 
         Return u
 
@@ -382,16 +382,16 @@ Public NotInheritable Class ToolSet
             e = e.Substring(e.IndexOf("?") + 1)
         End If
 
-        Dim res_uri As New Generic.Dictionary(Of String, String)
+        Dim result As New Generic.Dictionary(Of String, String)
         Dim parts = e.Split("&"c)
 
         For Each it In parts
             ' Each pair needs an "=" and keys must be unique, else Add or the index throws; values
             ' are not URL-decoded, and "x=1=2" keeps only "1".
-            res_uri.Add(it.Split("="c)(0), it.Split("="c)(1))
+            result.Add(it.Split("="c)(0), it.Split("="c)(1))
         Next
 
-        Return res_uri
+        Return result
 
     End Function
 
