@@ -27,9 +27,9 @@ Public NotInheritable Class AESEncryption
         Dim passwordBytes() As Byte = Encoding.UTF8.GetBytes(password)
 
         '' Hash the password with SHA256 - converts to key
-        Dim _bytes() As Byte = SHA256.Create().ComputeHash(passwordBytes)
+        Dim passwordHash() As Byte = SHA256.Create().ComputeHash(passwordBytes)
 
-        Dim bytesEncrypted() As Byte = AES_Encrypt(bytesToBeEncrypted, _bytes)
+        Dim bytesEncrypted() As Byte = AES_Encrypt(bytesToBeEncrypted, passwordHash)
 
         Return Convert.ToBase64String(bytesEncrypted)
     End Function
@@ -44,9 +44,9 @@ Public NotInheritable Class AESEncryption
         Dim passwordBytes() As Byte = Encoding.UTF8.GetBytes(password)
 
         '' Hash the password with SHA256 - converts to key
-        Dim _bytes() As Byte = SHA256.Create().ComputeHash(passwordBytes)
+        Dim passwordHash() As Byte = SHA256.Create().ComputeHash(passwordBytes)
 
-        Dim bytesDecrypted() As Byte = AES_Decrypt(bytesToBeDecrypted, _bytes)
+        Dim bytesDecrypted() As Byte = AES_Decrypt(bytesToBeDecrypted, passwordHash)
 
         Return Encoding.UTF8.GetString(bytesDecrypted)
     End Function
