@@ -329,11 +329,11 @@ Public NotInheritable Class HistoricalDataPointChain
                 totalVolume = q.totalVolume
                 RaiseEvent AfterQuoteAppended(q)
             Else
-                Dim o As HistoricalDataPoint = Data.Last
-                o.AddVolume(CLng(VolumeTraded))
-                o.High = Math.Max(o.High, CDbl(TruePrice))
-                o.Low = Math.Min(o.Low, CDbl(TruePrice))
-                o.Close = CDbl(TruePrice)
+                Dim lastBar As HistoricalDataPoint = Data.Last
+                lastBar.AddVolume(CLng(VolumeTraded))
+                lastBar.High = Math.Max(lastBar.High, CDbl(TruePrice))
+                lastBar.Low = Math.Min(lastBar.Low, CDbl(TruePrice))
+                lastBar.Close = CDbl(TruePrice)
                 totalVolume = q.totalVolume
                 RaiseEvent AfterQuoteUpdated(q)
             End If
@@ -421,8 +421,8 @@ Public NotInheritable Class HistoricalDataPointChain
         If ID <> Nothing Then
             ' The ID is expected to have at least four underscore-separated parts, the third and
             ' fourth being tick counts. Anything shorter throws here.
-            Dim x() As String = ID.Split("_")
-            ID = HistQuoteDataBaseRequest.GetID(x(0), i, New Date(CLng(x(2))), New Date(CLng(x(3))))
+            Dim parts() As String = ID.Split("_")
+            ID = HistQuoteDataBaseRequest.GetID(parts(0), i, New Date(CLng(parts(2))), New Date(CLng(parts(3))))
         End If
     End Sub
     Public Function CompressToSingleDataPoint() As HistoricalDataPoint
@@ -517,9 +517,9 @@ Public NotInheritable Class HistoricalDataPointChain
         Next
         If IsOutOfOrder = True Then
             ' Order By is stable, so points with equal dates keep their relative order.
-            Dim sorting = (From p In Data Order By p.Date).ToList
+            Dim sorted = (From p In Data Order By p.Date).ToList
             Clear()
-            AddRange(sorting)
+            AddRange(sorted)
         End If
     End Sub
     Public Sub Clear()

@@ -175,16 +175,16 @@ RET:
             ' Fields are ordered date, open, high, low, close, volume, matching ToFastString;
             ' splitting on commas assumes the date contains no comma in the current culture. The
             ' numbers are read in the invariant culture they are written in.
-            Dim L() As String = S.Split(",")
+            Dim fields() As String = S.Split(",")
             ' Each assignment parses its text and stops at the first failure, keeping the fields
             ' already set; the date is parsed last, so a bad number leaves the date unchanged.
             Try
-                _Open = Double.Parse(L(1), Globalization.CultureInfo.InvariantCulture)
-                _High = Double.Parse(L(2), Globalization.CultureInfo.InvariantCulture)
-                _Low = Double.Parse(L(3), Globalization.CultureInfo.InvariantCulture)
-                _Close = Double.Parse(L(4), Globalization.CultureInfo.InvariantCulture)
-                _Volume = Long.Parse(L(5), Globalization.CultureInfo.InvariantCulture)
-                Me.Date = DateTime.Parse(L(0))
+                _Open = Double.Parse(fields(1), Globalization.CultureInfo.InvariantCulture)
+                _High = Double.Parse(fields(2), Globalization.CultureInfo.InvariantCulture)
+                _Low = Double.Parse(fields(3), Globalization.CultureInfo.InvariantCulture)
+                _Close = Double.Parse(fields(4), Globalization.CultureInfo.InvariantCulture)
+                _Volume = Long.Parse(fields(5), Globalization.CultureInfo.InvariantCulture)
+                Me.Date = DateTime.Parse(fields(0))
             Catch : End Try
 
         End Sub

@@ -281,11 +281,11 @@ Namespace Data
             End If
 
             'just loop through it all as it probably won't matter the performance
-            Dim Candles As List(Of TimeSalesItem) = (From o As TimeSalesItem In Me.Data Where o IsNot Nothing AndAlso o.Date > e).ToList
+            Dim Matches As List(Of TimeSalesItem) = (From o As TimeSalesItem In Me.Data Where o IsNot Nothing AndAlso o.Date > e).ToList
 
             ' The matches are collected before removal so that Data is not changed while it is
             ' being enumerated.
-            Candles.ForEach(Sub(c) Me.Data.Remove(c))
+            Matches.ForEach(Sub(c) Me.Data.Remove(c))
         End Sub
 
         ''' <summary>
@@ -298,9 +298,9 @@ Namespace Data
             End If
 
             'just loop through it all as it probably won't matter the performance
-            Dim Candles As List(Of TimeSalesItem) = (From o As TimeSalesItem In Me.Data Where o IsNot Nothing AndAlso o.Date < e).ToList
+            Dim Matches As List(Of TimeSalesItem) = (From o As TimeSalesItem In Me.Data Where o IsNot Nothing AndAlso o.Date < e).ToList
 
-            Candles.ForEach(Sub(c) Me.Data.Remove(c))
+            Matches.ForEach(Sub(c) Me.Data.Remove(c))
         End Sub
 
         Private Sub ChangeIDInterval(v As HistQuoteDataBaseRequest.EnumBarInterval)
@@ -310,10 +310,10 @@ Namespace Data
                 Exit Sub
             End If
 
-            Dim a() As String = ID.Split("_")
+            Dim parts() As String = ID.Split("_")
             ' Parts 2 and 3 of the ID are parsed as tick counts for DateTime, and part 0 is passed
             ' as the first GetID argument. An ID with fewer than four "_" parts throws.
-            ID = HistQuoteDataBaseRequest.GetID(a(0), v, New DateTime(CLng(a(2))), New DateTime(CLng(a(3))))
+            ID = HistQuoteDataBaseRequest.GetID(parts(0), v, New DateTime(CLng(parts(2))), New DateTime(CLng(parts(3))))
         End Sub
 
         ''' <summary>

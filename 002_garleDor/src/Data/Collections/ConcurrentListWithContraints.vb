@@ -169,13 +169,13 @@ Public Class OwnershipbasedDictionary(Of O)
         Return True
 
     End Function
-    Private Function GetCompositeKey(A As String, B As OwnershipCrendentialKey) As String
-        Return GetCompositeKey(A, B.Key)
+    Private Function GetCompositeKey(key As String, owner As OwnershipCrendentialKey) As String
+        Return GetCompositeKey(key, owner.Key)
     End Function
-    Private Function GetCompositeKey(A As String, B As String) As String
+    Private Function GetCompositeKey(key As String, owner As String) As String
         ' The key's length leads, so key "ord" with owner "A1" is stored under "3:ordA1" and key
         ' "or" with owner "dA1" under "2:ordA1".
-        Return Len(A) & ":" & A & B
+        Return Len(key) & ":" & key & owner
     End Function
     ''' <summary>
     ''' Returns true if the key combination returns an element.
