@@ -27,18 +27,18 @@ Public MustInherit Class AddinBase
     Public Function Now() As DateTime
         ' Without a data source context this is wall-clock time. Once a context is set, its
         ' CurrentTime is used, so backtests see the simulated time.
-        If _DataSourcContext Is Nothing Then
+        If _DataSourceContext Is Nothing Then
             Return DateTime.Now
         Else
-            Return _DataSourcContext.CurrentTime
+            Return _DataSourceContext.CurrentTime
         End If
     End Function
 
-    Private _DataSourcContext As Data.DataSourceContext
+    Private _DataSourceContext As Data.DataSourceContext
 
     Public Sub SetDataSourceContext(ByVal e As Data.DataSourceContext) Implements Interfaces.ISetDataSourceContext.SetDataSourceContext
         ' Replaces any earlier context, so Now follows the most recent one.
-        _DataSourcContext = New Data.DataSourceContext(e)
+        _DataSourceContext = New Data.DataSourceContext(e)
     End Sub
 
     ''' <summary>
@@ -47,10 +47,10 @@ Public MustInherit Class AddinBase
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Shared Function GetDefaultIcon() As Object
-        Dim iwatchLogo As New Windows.Media.ImageSourceConverter
+        Dim iconConverter As New Windows.Media.ImageSourceConverter
         ' The pack URI resolves against the host application's resources, so it needs that file
         ' present there.
-        GetDefaultIcon = iwatchLogo.ConvertFromString("pack://application:,,,/Resources/Graphics/GlobalIcon.png")
+        GetDefaultIcon = iconConverter.ConvertFromString("pack://application:,,,/Resources/Graphics/GlobalIcon.png")
     End Function
 
     ''' <summary>
