@@ -229,11 +229,11 @@ Namespace Addin
         ''' parts are ignored, and Nothing throws NullReferenceException.
         ''' </summary>
         Public Overloads Sub FromMinimalDescription(ByVal ss As String) 
-            Dim o As String() = ss.Split(";"c)
-            Me.UniqueGUID = o(0)
-            Me.FullNameSpaceClassName = o(1)
-            Me.Path = o(2)
-            Me.Title = o(3)
+            Dim parts As String() = ss.Split(";"c)
+            Me.UniqueGUID = parts(0)
+            Me.FullNameSpaceClassName = parts(1)
+            Me.Path = parts(2)
+            Me.Title = parts(3)
         End Sub
 #End Region
 

@@ -32,13 +32,13 @@ Namespace Addin
         ''' in list order.
         ''' </summary>
         Public Overrides Function Save() As XElement
-            Dim ff As XElement = MyBase.Save()
+            Dim result As XElement = MyBase.Save()
             Dim oParams = SuperSubBaseAbstract.CreateNewByName("Parameters")
             For Each o As AddinParameter In Me.Parameters
                 oParams.Add(o.Save)
             Next
-            ff.Add(oParams)
-            Return ff
+            result.Add(oParams)
+            Return result
         End Function
 
         ''' <summary>
@@ -48,12 +48,12 @@ Namespace Addin
         Public Sub AddParameters(ByVal ll As Object)
             If ll Is Nothing Then Return
             Me.Parameters.Clear()
-            Dim qq As PropertyInfo() = ll.GetType.GetProperties
+            Dim allProperties As PropertyInfo() = ll.GetType.GetProperties
             ' Checks run in order: a type named Color or Pen (matched by simple name), then
             ' HideFormMember, then Bindable, which decides alone when present. Display includes
             ' the property, and otherwise it needs read/write. Any exception excludes the
             ' property.
-            Dim props = qq.Where(Function(p As PropertyInfo)
+            Dim props = allProperties.Where(Function(p As PropertyInfo)
                                      Try
                                          If p.PropertyType.Name = "Color" Then
                                              Return False
