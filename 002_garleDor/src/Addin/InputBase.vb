@@ -105,12 +105,12 @@ Public Class InputBase
 
         Try
             If TypeOf o Is StrategyUtilityOutput Then
-                Dim _StrategyUtilityOutput = DirectCast(o, StrategyUtilityOutput)
+                Dim utilityOutput = DirectCast(o, StrategyUtilityOutput)
                 ' Only the first item is read, and it must be a key-value pair.
-                If Not (_StrategyUtilityOutput.Items.Any AndAlso TypeOf (_StrategyUtilityOutput.Items(0)) Is StrategyUtilityItemKeyValuePair) Then
+                If Not (utilityOutput.Items.Any AndAlso TypeOf (utilityOutput.Items(0)) Is StrategyUtilityItemKeyValuePair) Then
                     result.Errors.Add("StrategyUtilityOutput only supports StrategyUtilityItemKeyValuePair")
                 Else
-                    result.Data = DirectCast(_StrategyUtilityOutput.Items(0), StrategyUtilityItemKeyValuePair).Value
+                    result.Data = DirectCast(utilityOutput.Items(0), StrategyUtilityItemKeyValuePair).Value
                 End If
                 Return result
             End If
@@ -219,7 +219,7 @@ Public Class InputBase
         Dim sValue$
         Dim sName$
         Dim properties = Me.GetType.GetProperties
-        Dim sBareProperties = properties.Where(Function(p)
+        Dim shownProperties = properties.Where(Function(p)
                                                    Try
                                                        ' Colour and pen settings are skipped by type name.
                                                        If (p.PropertyType.Name = "Color" OrElse p.PropertyType.Name = "Pen") Then
@@ -256,7 +256,7 @@ Public Class InputBase
                                                                          End If
                                                                          Return 1
                                                                      End Function).ToList
-        sBareProperties.ForEach(Sub(p)
+        shownProperties.ForEach(Sub(p)
                                     ' The counter starts at -1, so the first counted setting gets
                                     ' index 0, letter a.
                                     iParameterCount += 1
@@ -405,13 +405,13 @@ Public Class InputBase
     Public Sub ConnectFrom(e As Object) Implements IScriptingAddInConnection.ConnectFrom
         Try
             If TypeOf e Is InputBase Then
-                Dim _InputBase As InputBase
-                _InputBase = DirectCast(e, InputBase)
-                Me.garleDor = _InputBase.garleDor
-                MyBase.DataSourceContext.CopyFrom(_InputBase.DataSourceContext)
-                Me.AssociatedOrderInfo = _InputBase.AssociatedOrderInfo
-                Me.Session = _InputBase.Session
-                _InputBase = Nothing
+                Dim other As InputBase
+                other = DirectCast(e, InputBase)
+                Me.garleDor = other.garleDor
+                MyBase.DataSourceContext.CopyFrom(other.DataSourceContext)
+                Me.AssociatedOrderInfo = other.AssociatedOrderInfo
+                Me.Session = other.Session
+                other = Nothing
             End If
         Catch
         End Try
