@@ -275,8 +275,6 @@ Public Class InputBase
                                         ' back.
                                         If sValue = Nothing Then
                                             iParameterCount -= 1
-                                        Else
-                                            sValue = sValue
                                         End If
                                     Catch ex As Exception
 
