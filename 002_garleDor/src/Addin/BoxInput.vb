@@ -123,12 +123,12 @@ Public Class BoxInput
 
     Public Event OnRequestFormRedraw(Sender As Object) Implements IRequestFormRedraw.OnRequestFormRedraw
 
-    Private Function Serialize(A As Dictionary(Of String, String)) As String
+    Private Function Serialize(settings As Dictionary(Of String, String)) As String
 
         Dim xDoc = New XDocument
         Dim xRoot = New XElement("root")
         Dim xE As XElement
-        For Each s In A
+        For Each s In settings
             ' Each key becomes an element name, so a key that is not a valid XML name throws. For
             ' example, {"A"="1"} gives <root><A>1</A></root>.
             xE = New XElement(s.Key)
@@ -139,20 +139,20 @@ Public Class BoxInput
         Return xDoc.ToString()
     End Function
 
-    Private Sub Deserialize(A As Dictionary(Of String, String), B As String)
+    Private Sub Deserialize(settings As Dictionary(Of String, String), serialized As String)
         ' A null or empty string leaves the dictionary unchanged.
-        If B <> Nothing Then
-            A.Clear()
-            Dim xS = New Xml.XmlReaderSettings
+        If serialized <> Nothing Then
+            settings.Clear()
+            Dim readerSettings = New Xml.XmlReaderSettings
 
-            xS.IgnoreWhitespace = True
+            readerSettings.IgnoreWhitespace = True
             ' The document's first node is taken as the root. Whitespace is ignored so that this
             ' node is not a whitespace text node.
-            Dim eRoot As XElement = CType(XDocument.Load(Xml.XmlReader.Create(New IO.StringReader(B), xS)).FirstNode, XElement)
+            Dim eRoot As XElement = CType(XDocument.Load(Xml.XmlReader.Create(New IO.StringReader(serialized), readerSettings)).FirstNode, XElement)
 
             For Each xE As XElement In eRoot.Elements
                 ' If an element name repeats, the later value overwrites the earlier one.
-                A.Item(xE.Name.LocalName) = xE.Value
+                settings.Item(xE.Name.LocalName) = xE.Value
             Next
         End If
     End Sub
@@ -177,14 +177,14 @@ Public Class BoxInput
     Public ReadOnly Property MappedProperties As New List(Of PropertyMappingReference)
 
     Public Function GenerateMultipleProperties(p As Reflection.PropertyInfo) As List(Of PropertyInfoShell) Implements IDataFormGenerateMultipleProperties.GenerateMultipleProperties
-        Dim _Ps = New List(Of PropertyInfoShell)
+        Dim result = New List(Of PropertyInfoShell)
 
         Select Case p.Name
             Case "Header"
                 If Mode = EnumEditMode.Design_Time Then
                     For Each xP In Header.GetType.GetProperties()
                         If CanReadWrite(xP) Then
-                            _Ps.Add(CType(xP, PropertyInfoShell))
+                            result.Add(CType(xP, PropertyInfoShell))
                         End If
                     Next
                 End If
@@ -215,12 +215,12 @@ Public Class BoxInput
                     ' the first unmarked mapping with the same type name and group key. Ungrouped
                     ' and marked mappings pass through, so the existence check below can clear a
                     ' mark.
-                    Dim _ChildProperties = (From M As PropertyMappingReference In MappedProperties
+                    Dim childProperties = (From M As PropertyMappingReference In MappedProperties
                                  Where If(M.HasGroupedMappingKey AndAlso Not M.MarkedForRemoval,
                                           M Is MappedProperties.FirstOrDefault(Function(d) d.IsMatchByTypeGroupKey(M.TypeName, M.GroupedMappingKey) AndAlso Not d.MarkedForRemoval),
                                           True)).ToList
 
-                    For Each xM In _ChildProperties
+                    For Each xM In childProperties
 
                         ' Mappings that were not resolved in the first pass, or that lack a source
                         ' object, are requested again before the existence check.
@@ -238,14 +238,14 @@ Public Class BoxInput
                         If xM.Property IsNot Nothing Then
 
                             Try
-                                Dim _Exists As Boolean
-                                RaiseEvent OnRequestPropertyMappingReferenceValidateOfExistence(xM, _Exists)
+                                Dim exists As Boolean
+                                RaiseEvent OnRequestPropertyMappingReferenceValidateOfExistence(xM, exists)
 
                                 ' A mapping marked in the first pass can be revived here if its
                                 ' property now resolves and still exists.
-                                If _Exists Then
+                                If exists Then
                                     xM.MarkedForRemoval = False
-                                    _Ps.Add(New PropertyInfoShell(xM))
+                                    result.Add(New PropertyInfoShell(xM))
                                 Else
                                     xM.MarkForRemoval()
                                 End If
@@ -269,7 +269,7 @@ Public Class BoxInput
 
 
         End Select
-        Return _Ps
+        Return result
     End Function
 
     Public Function GetAlternateDataBindingSource(p As Reflection.PropertyInfo) As Object _
@@ -345,11 +345,11 @@ Public Class BoxInput
             Try
                 ' The group key is looked up before anything is removed, because GetGroupKey
                 ' searches MappedProperties and would no longer find it.
-                Dim _GroupKey = If(r.Property IsNot Nothing, GetGroupKey(r.Property), Nothing)
+                Dim groupKey = If(r.Property IsNot Nothing, GetGroupKey(r.Property), Nothing)
 
                 ' This removes the matching mapping and every mapping that shares its type name
                 ' and group key.
-                MappedProperties.RemoveAll(Function(m) m.IsTheSame(r) OrElse m.IsMatchByTypeGroupKey(r.TypeName, _GroupKey))
+                MappedProperties.RemoveAll(Function(m) m.IsTheSame(r) OrElse m.IsMatchByTypeGroupKey(r.TypeName, groupKey))
 
 
             Catch
@@ -378,21 +378,21 @@ Public Class BoxInput
 
 
     Public Function GetGroupedMappings(p As PropertyInfoShell) As List(Of PropertyMappingReference)
-        Dim _GroupKey = GetGroupKey(p)
+        Dim groupKey = GetGroupKey(p)
         ' A property with no group key gives an empty list, not every ungrouped mapping.
-        If _GroupKey = Nothing Then
+        If groupKey = Nothing Then
             Return New List(Of PropertyMappingReference)
         End If
 
         ' This matches on group key alone, so mappings from any type that share the key are
         ' returned.
-        Return MappedProperties.Where(Function(o) _GroupKey = o.GroupedMappingKey).ToList
+        Return MappedProperties.Where(Function(o) groupKey = o.GroupedMappingKey).ToList
     End Function
 
-    Private Function GetGroupKey(A As PropertyInfoShell) As String
+    Private Function GetGroupKey(shell As PropertyInfoShell) As String
         ' A group key is found only on a mapping that matches the shell by name and type, and also
         ' by source GUID and name.
-        Return MappedProperties.FirstOrDefault(Function(n) n.HasGroupedMappingKey AndAlso n.IsMatchByNameAndType(A) AndAlso n.IsMatchTypeByGUIDAndName(A.SourceGUID, A.Name))?.GroupedMappingKey
+        Return MappedProperties.FirstOrDefault(Function(n) n.HasGroupedMappingKey AndAlso n.IsMatchByNameAndType(shell) AndAlso n.IsMatchTypeByGUIDAndName(shell.SourceGUID, shell.Name))?.GroupedMappingKey
     End Function
 
     Public Function RequiresMultiSourceMapping(p As PropertyInfoShell) As Boolean
@@ -407,8 +407,8 @@ Public Class BoxInput
                 If _MappedProperties IsNot Nothing Then
                     ' Each mapping is disposed before the list is cleared. Header is disposed
                     ' along with them.
-                    For Each _PD In _MappedProperties
-                        _PD.Dispose()
+                    For Each mapping In _MappedProperties
+                        mapping.Dispose()
                     Next
                     _MappedProperties.Clear()
                 End If
