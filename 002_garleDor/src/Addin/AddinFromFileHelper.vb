@@ -45,15 +45,15 @@ Public Class AddinFromFileHelper
     Private Sub OnChanged(Source As Object, e As System.IO.FileSystemEventArgs) Handles watcher.Changed
         ' Set before loading, so the add-in is marked changed even if the reload fails.
         _Addin.FileHasChanged = True
-        Dim x = ScriptingHelper.LoadAssemblyFromFile(_PathToAddinFile, CopyVersionOfExe(_PathToAddinFile))
-        If x.Errors.HasErrors Then
+        Dim loadResult = ScriptingHelper.LoadAssemblyFromFile(_PathToAddinFile, CopyVersionOfExe(_PathToAddinFile))
+        If loadResult.Errors.HasErrors Then
         Else
-            If x.Data Is Nothing Then
+            If loadResult.Data Is Nothing Then
 
             Else
                 Try
                     ' If creation throws, LoadedAddinState keeps its previous value.
-                    _Addin.LoadedAddinState = x.Data.CreateInstance(_AssemblyClassFullName, True)
+                    _Addin.LoadedAddinState = loadResult.Data.CreateInstance(_AssemblyClassFullName, True)
                 Catch ex As Exception
 
                 End Try
@@ -67,14 +67,14 @@ Public Class AddinFromFileHelper
     ''' Returns the first unused name, e.g. "x.dll" gives "x.dll.v1.dll", or "x.dll.v2.dll" if v1
     ''' exists.
     ''' </summary>
-    Private Function CopyVersionOfExe(p As String) As String
+    Private Function CopyVersionOfExe(filePath As String) As String
         Dim i As Integer = 1
-        Dim n As String = p & String.Format(".v{0}.dll", i)
-        While File.Exists(n)
+        Dim candidate As String = filePath & String.Format(".v{0}.dll", i)
+        While File.Exists(candidate)
             i += 1
-            n = p & String.Format(".v{0}.dll", i)
+            candidate = filePath & String.Format(".v{0}.dll", i)
         End While
-        Return n
+        Return candidate
     End Function
     ''' <summary>
     ''' Deletes sibling "&lt;name&gt;.*" files that end in ".dll", e.g. "x.dll.v3.dll", but never
