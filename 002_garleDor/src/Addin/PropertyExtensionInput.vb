@@ -34,34 +34,34 @@ Public Class PropertyExtensionInput
         Return args
     End Function
 
-    Private Function GetAddinEditorContext1() As Arguments.AddinEditorContext Implements Interfaces.IRequestAddinEditorContext.GetAddinEditorContext
+    Private Function IRequestAddinEditorContext_GetAddinEditorContext() As Arguments.AddinEditorContext Implements Interfaces.IRequestAddinEditorContext.GetAddinEditorContext
         Return GetAddinEditorContext()
     End Function
     ''' <summary>
     ''' Only Target_Property gets choices; any other name returns an empty list.
     ''' </summary>
     Public Overridable Function GetCustomDataFormList(PropertyName As String) As List(Of KeyValuePair(Of String, String)) Implements ICreateCustomDataFormList.GetCustomDataFormList
-        Dim l As New List(Of KeyValuePair(Of String, String))
+        Dim choices As New List(Of KeyValuePair(Of String, String))
         Select Case PropertyName
             Case NameOf(Target_Property)
                 Dim context = GetAddinEditorContext()
-                Dim propsTS As New List(Of PropertyInfo)
+                Dim targets As New List(Of PropertyInfo)
                 ' If any link in this chain is Nothing, no properties are offered.
                 If context IsNot Nothing AndAlso context.Current IsNot Nothing AndAlso context.Current.Parent IsNot Nothing AndAlso context.Current.Parent.Input IsNot Nothing Then
 
                     ' Lists every public property of the parent add-in's input, filtered below.
-                    propsTS = context.Current.Parent.Input.GetType.GetProperties.ToList
+                    targets = context.Current.Parent.Input.GetType.GetProperties.ToList
                 End If
 
-                propsTS.ForEach(Sub(o)
+                targets.ForEach(Sub(o)
                                     If IsValidTargetProperty(o) Then
-                                        l.Add(New KeyValuePair(Of String, String)(o.Name, o.Name & " eer"))
+                                        choices.Add(New KeyValuePair(Of String, String)(o.Name, o.Name & " eer"))
                                     End If
 
                                 End Sub)
 
         End Select
-        Return l
+        Return choices
     End Function
 
     ''' <summary>
