@@ -71,11 +71,11 @@ Public Class PriceLevelDataChain
     ''' <param name="Length"></param>
     ''' <param name="NewReturnValues"></param>
     Public Sub LoadData(OriginalData As garleDor.Data.HistoricalDataPointChain, BeginIndex As Integer, Length As Integer, NewReturnValues As Double())
-        Dim l = NewReturnValues.Count
+        Dim count = NewReturnValues.Count
 
         ' Nothing is added when NewReturnValues is empty or BeginIndex + 1 exceeds its count;
         ' existing items stay either way.
-        If l > 0 AndAlso (BeginIndex + 1) <= l Then
+        If count > 0 AndAlso (BeginIndex + 1) <= count Then
             Dim i = 0
             ' Value i is dated by bar BeginIndex + 1 + i: with BeginIndex 2 and Length 3, values 0
             ' to 2 take the dates of bars 3, 4 and 5.

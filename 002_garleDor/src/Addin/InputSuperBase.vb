@@ -42,9 +42,9 @@ Namespace Addin
             Optimizations.Clear()
 
             For Each E2 In e.Element("Optimizations").Elements
-                Dim I As Abstracts.OptimizationSetting = Abstracts.SuperSubBaseAbstract.CreateObjectInstance(E2)
+                Dim setting As Abstracts.OptimizationSetting = Abstracts.SuperSubBaseAbstract.CreateObjectInstance(E2)
                 ' Dictionary.Add throws if two saved settings share a PropertyName.
-                Optimizations.Add(I.PropertyName, I)
+                Optimizations.Add(setting.PropertyName, setting)
             Next
         End If
     End Sub

@@ -62,11 +62,11 @@ Public NotInheritable Class StrategyUtilityOrderAdjustment
 		Select Case Expiration_Unit
 			Case EnumExpirationType.Intervals
 
-				Dim CurrentTimeMinus = Data.HistoricalDataPointChain.GetSnapPoint(CurrentTime, Expiration_Interval)
+				Dim SnapPoint = Data.HistoricalDataPointChain.GetSnapPoint(CurrentTime, Expiration_Interval)
 
 				' The interval's numeric value is used as a minute count. For an interval valued 5
 				' and an offset of 2, expiry is the snap point plus 10 minutes.
-				CurrentOrderDateTime = CurrentTimeMinus.AddMinutes(Expiration_Interval * Expiration_Offset)
+				CurrentOrderDateTime = SnapPoint.AddMinutes(Expiration_Interval * Expiration_Offset)
 			Case EnumExpirationType.Days
 				' The Decimal offset is converted to Double, so an offset of 1.5 gives 36 hours.
 				CurrentOrderDateTime = CurrentTime.AddDays(Expiration_Offset)
