@@ -629,25 +629,25 @@ Namespace Abstracts
                 Dim mult As Integer = If(longOrShort = EnumLongShort.LONG, 1, -1)
 
 
-                Dim CBMV As Decimal = GetCostBasisMartketValue() * mult
+                Dim costBasisValue As Decimal = GetCostBasisMartketValue() * mult
                 ' Falls back to the previous close when there is no last trade above zero.
                 marketValue = CalculateSignedMarketValue(If(q.lastTrade > Nothing, q.lastTrade, q.prevClose)) * mult
                 ' Exit price: the bid for LONG, the ask otherwise.
-                Dim CSell_MV As Decimal = If(longOrShort = EnumLongShort.LONG, q.bid, q.ask)
+                Dim exitPrice As Decimal = If(longOrShort = EnumLongShort.LONG, q.bid, q.ask)
 
 
-                Dim CSell_MV2 As Decimal = CalculateSignedMarketValue(CSell_MV) * mult
+                Dim exitMarketValue As Decimal = CalculateSignedMarketValue(exitPrice) * mult
 
 
                 ' With a cost of 1000 and a value of 1100, GainN is 100 and the colour turns
                 ' green.
-                GainN = marketValue - CBMV
+                GainN = marketValue - costBasisValue
 
-                GainPCTN = MarketMath.PercentageChange(CBMV, marketValue) * mult
-                UnrealizedGain = CSell_MV2 - CBMV
+                GainPCTN = MarketMath.PercentageChange(costBasisValue, marketValue) * mult
+                UnrealizedGain = exitMarketValue - costBasisValue
 
 
-                Unrealized_PCT_Gain = MarketMath.PercentageChange(CBMV, CSell_MV2) * mult
+                Unrealized_PCT_Gain = MarketMath.PercentageChange(costBasisValue, exitMarketValue) * mult
 
 
                 GainIntradayN = CalculateSignedMarketValue(q.Change) * mult
