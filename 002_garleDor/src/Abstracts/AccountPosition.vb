@@ -84,7 +84,7 @@ Namespace Abstracts
         ''' </summary>
         Function ConvertToOrder() As Order Implements Interfaces.IConvertToOrder.ConvertToOrder
             Dim t As New Order(Save)
-            With DirectCast(t, Order)
+            With t
                 .Quote.Load(ConvertToQuote.SaveMinimum)
                 .orderedQuantity = qty
                 .orderAction = Order.GetEnteringOrderAction(t.Quote, longOrShort)
