@@ -51,10 +51,10 @@ Namespace Abstracts
             End If
             ' The value's place from the range start to its end picks the item: with the default 0
             ' to 1 range, 0.5 gives index 1 of 3.
-            Dim percentage = Math.Round((value - GetRange(Range_Starts)) / (GetRange(Range_Ends) - GetRange(Range_Starts)) * (sentiments.Count - 1))
+            Dim index = Math.Round((value - GetRange(Range_Starts)) / (GetRange(Range_Ends) - GetRange(Range_Starts)) * (sentiments.Count - 1))
 
 
-            Return sentiments(percentage)
+            Return sentiments(index)
 
         End Function
 
