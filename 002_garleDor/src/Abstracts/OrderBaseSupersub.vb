@@ -96,12 +96,12 @@ Public Class OrderBaseSupersub
     Public Property ParentGUID As String
 
     Public Function Generate20CharID() As String
-        Dim x = Now
+        Dim stamp = Now
         ' Date parts are not zero-padded, so this prefix runs 11 to 17 characters. With the 32 hex
         ' characters of the GUID the total is always over 20, so Substring never runs short, and
         ' more date characters mean fewer GUID characters are kept.
-        Dim Date20Char As String = $"{x.Day}{x.Month}{x.Year}{x.Hour}{x.Minute}{x.Second}{x.Millisecond}"
-        Return (Date20Char + Guid.NewGuid.ToString.Replace("-", "")).Substring(0, 20)
+        Dim datePrefix As String = $"{stamp.Day}{stamp.Month}{stamp.Year}{stamp.Hour}{stamp.Minute}{stamp.Second}{stamp.Millisecond}"
+        Return (datePrefix + Guid.NewGuid.ToString.Replace("-", "")).Substring(0, 20)
     End Function
 
     <Display(Name:="Order Origin", Description:="Specifies the order's starting origin.")>
