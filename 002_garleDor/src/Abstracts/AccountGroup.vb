@@ -139,10 +139,10 @@ Namespace Abstracts
 
         Public Overrides Function Save() As XElement
             Dim Q = MyBase.Save
-            Dim CollectionBase = CreateNewByName(NameOf(Accounts))
+            Dim accountsElement = CreateNewByName(NameOf(Accounts))
             ' Members keep only their ID and broker on save.
-            Accounts.ForEach(Sub(a) CollectionBase.Add(a.SaveMinimum))
-            Q.Add(CollectionBase)
+            Accounts.ForEach(Sub(a) accountsElement.Add(a.SaveMinimum))
+            Q.Add(accountsElement)
             Return Q
         End Function
 
