@@ -41,7 +41,7 @@ Namespace Abstracts
         Shared Function GetPracticeAccountIDShared(ByVal IDbase As Integer) As String
             Dim f As String = IDbase.ToString
             If f = Nothing Then f = "0"
-            Return New String("0"c, 8 - f.Length) + f.ToString
+            Return New String("0"c, 8 - f.Length) + f
 
         End Function
         Function IsPracticeAccount() As Boolean
