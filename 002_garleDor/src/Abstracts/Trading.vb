@@ -57,7 +57,7 @@ End Class
 <ComVisible(True)>
 Public Class Tick
     Public Property Price As Decimal
-    <DisplayFormat(DataFormatString:="{0: MM/dd/yyyy hh:mm:ss.fff tt}")>
+    <DisplayFormat(DataFormatString:=CommonShared.DateTimeFormatToMilliseconds)>
     <Display(Name:="Date Time",
                  Description:="The date and time the quote request was processed by the system.")>
     Public Property Time As Date = Now()
