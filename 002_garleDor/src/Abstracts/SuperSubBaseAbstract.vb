@@ -170,13 +170,13 @@ Public Class SuperSubBaseAbstract
         ' Expects the layout <Key><TypeFullName .../></Key>, as written by SaveToByKey. The first
         ' node under Key must be that element, because a leading comment or text node makes the
         ' cast throw.
-        Dim ElDependent As XElement = e.Element(Key)
-        If ElDependent IsNot Nothing Then
-            Dim o As Object = CreateLoadableInstance(CType(ElDependent.FirstNode, XElement).Name.LocalName)
+        Dim KeyElement As XElement = e.Element(Key)
+        If KeyElement IsNot Nothing Then
+            Dim o As Object = CreateLoadableInstance(CType(KeyElement.FirstNode, XElement).Name.LocalName)
             If o IsNot Nothing Then
                 ' This is a late-bound call resolved at run time. CreateLoadableInstance only
                 ' returns ISaveLoad types, so a Load method exists.
-                o.Load(CType(ElDependent.FirstNode, XElement))
+                o.Load(CType(KeyElement.FirstNode, XElement))
             End If
             Return o
         End If
@@ -185,11 +185,11 @@ Public Class SuperSubBaseAbstract
 
     Public Shared Function CreateObjectInstance(ManifestModuleName As String, ByVal TypeName As String) As Object
         Try
-            Dim LD As Reflection.Assembly
+            Dim FoundAssembly As Reflection.Assembly
             ' Matching is by module file name, such as "Name.dll", and only among assemblies
             ' already loaded in this AppDomain. An unmatched module or type returns Nothing.
-            LD = (From p As Reflection.Assembly In System.AppDomain.CurrentDomain.GetAssemblies() Where p.ManifestModule.Name = ManifestModuleName).FirstOrDefault
-            Return LD.CreateInstance(TypeName)
+            FoundAssembly = (From p As Reflection.Assembly In System.AppDomain.CurrentDomain.GetAssemblies() Where p.ManifestModule.Name = ManifestModuleName).FirstOrDefault
+            Return FoundAssembly.CreateInstance(TypeName)
         Catch
             Return Nothing
         End Try
@@ -313,15 +313,15 @@ Public Class SuperSubBaseAbstract
 
         If p IsNot Nothing Then
             Try
-                Dim MD As ComponentModel.DataAnnotations.DisplayAttribute
+                Dim Display As ComponentModel.DataAnnotations.DisplayAttribute
                 Dim strValue As String = Nothing
 
                 ' The display name is DisplayAttribute.Name when it is set and non-empty,
                 ' otherwise the property name. Nothing is returned only when p is Nothing or the
                 ' lookup throws.
                 If Attribute.IsDefined(p, GetType(ComponentModel.DataAnnotations.DisplayAttribute)) Then
-                    MD = CType(Attribute.GetCustomAttribute(p, GetType(ComponentModel.DataAnnotations.DisplayAttribute)), ComponentModel.DataAnnotations.DisplayAttribute)
-                    strValue = MD.Name
+                    Display = CType(Attribute.GetCustomAttribute(p, GetType(ComponentModel.DataAnnotations.DisplayAttribute)), ComponentModel.DataAnnotations.DisplayAttribute)
+                    strValue = Display.Name
                 End If
                 If String.IsNullOrEmpty(strValue) Then
                     strValue = p.Name
@@ -420,16 +420,16 @@ Public Class SuperSubBaseAbstract
     Public Function GetMembersByType(ByVal s() As String) As ObservableCollection(Of PropertyInfo)
         ' Matching is on the short Type.Name, so Nullable properties, whose name is "Nullable`1",
         ' never match.
-        Dim p1 As New ObservableCollection(Of PropertyInfo)
+        Dim Members As New ObservableCollection(Of PropertyInfo)
         Dim p() As System.Reflection.PropertyInfo
         p = Me.GetType.GetProperties
         For Each Pd As System.Reflection.PropertyInfo In p
 
             If s.Contains(Pd.PropertyType.Name) Then
-                p1.Add(Pd)
+                Members.Add(Pd)
             End If
         Next
-        Return p1
+        Return Members
     End Function
     ''' <summary>
     ''' Returns whether the attribute Bindable 
@@ -450,7 +450,7 @@ Public Class SuperSubBaseAbstract
 
     Public Function GetMembersAndDisplay() As Dictionary(Of String, String)
 
-        Dim p1 As New Dictionary(Of String, String)
+        Dim Members As New Dictionary(Of String, String)
         Dim p() As System.Reflection.PropertyInfo
         p = Me.GetType.GetProperties
         Dim strName As String
@@ -460,10 +460,10 @@ Public Class SuperSubBaseAbstract
             If IsBindable(Pd) Then
 
                 strName = Me.GetPropertyDisplayName(Pd.Name)
-                p1.Add(Pd.Name, strName)
+                Members.Add(Pd.Name, strName)
             End If
         Next
-        Return p1
+        Return Members
     End Function
     ''' <summary>
     ''' Get all Numeric Types including Enums
@@ -564,14 +564,14 @@ Public Class SuperSubBaseAbstract
         Try
             ' Both Nothing and "" compare equal to Nothing here, so neither is parsed.
             If e <> Nothing Then
-                Dim NewE As XDocument = XDocument.Load(New System.IO.StringReader(e))
-                If NewE IsNot Nothing Then
+                Dim Doc As XDocument = XDocument.Load(New System.IO.StringReader(e))
+                If Doc IsNot Nothing Then
                     If TypeOf (o) Is SuperSubBaseAbstract Then
                         ' The root element's name is not checked against the target's type.
                         ' SuperSubBaseAbstract targets use their own, possibly overridden, Load.
-                        CType(o, SuperSubBaseAbstract).Load(CType(NewE.FirstNode, XElement))
+                        CType(o, SuperSubBaseAbstract).Load(CType(Doc.FirstNode, XElement))
                     Else
-                        Load(CType(NewE.FirstNode, XElement), o)
+                        Load(CType(Doc.FirstNode, XElement), o)
                     End If
                 End If
             End If
@@ -634,12 +634,12 @@ Public Class SuperSubBaseAbstract
 
 
                                 Dim FinalString As String = CStr(v)
-                                Dim IDIN As Long = 0
+                                Dim Milliseconds As Long = 0
                                 ' Whole-number strings are read as milliseconds since 1970-01-01
                                 ' UTC. For example, "86400000" gives 2 Jan 1970 00:00 UTC.
                                 ' ToLocalTime treats the unspecified-kind value as UTC and shifts
                                 ' it to local time.
-                                If Long.TryParse(FinalString, IDIN) Then
+                                If Long.TryParse(FinalString, Milliseconds) Then
 
                                     'Convert milliseconds since 1970 into a date
                                     Dim dtDateTime As New DateTime(1970, 1, 1, 0, 0, 0)
@@ -815,12 +815,12 @@ Public Class SuperSubBaseAbstract
         Dim le As XElement = CreateNewByName(SuperSubBaseAbstract.GetXElementName(o))
 
         Dim st As String
-        Dim IsLoaded As Boolean = CanLoadComplexHierarchy(o)
+        Dim SupportsComplex As Boolean = CanLoadComplexHierarchy(o)
         Dim IsComplex As Boolean
         For Each pInfo As System.Reflection.PropertyInfo In o.GetType.GetProperties()
             ' A property is complex only when the object supports complex hierarchies and the
             ' property type derives from this class and carries SerializeComplexObject.
-            IsComplex = IsLoaded AndAlso Me.IsComplex(pInfo)
+            IsComplex = SupportsComplex AndAlso Me.IsComplex(pInfo)
 
             If (CanReadWrite(pInfo) AndAlso CanSerialize(pInfo)) OrElse IsComplex Then
 
@@ -868,11 +868,11 @@ Public Class SuperSubBaseAbstract
         Next
         Return le
     End Function
-    Private Function IsComplex(A As System.Reflection.PropertyInfo) As Boolean
-        Return A.PropertyType.IsSubclassOf(GetType(SuperSubBaseAbstract)) AndAlso Attribute.IsDefined(A, GetType(garleDor.Attributes.SerializeComplexObject))
+    Private Function IsComplex(p As System.Reflection.PropertyInfo) As Boolean
+        Return p.PropertyType.IsSubclassOf(GetType(SuperSubBaseAbstract)) AndAlso Attribute.IsDefined(p, GetType(garleDor.Attributes.SerializeComplexObject))
     End Function
-    Private Function CanLoadComplexHierarchy(A As Object) As Boolean
-        Return TypeOf (A) Is Interfaces.ISupportSerializationForComplexObjects
+    Private Function CanLoadComplexHierarchy(o As Object) As Boolean
+        Return TypeOf (o) Is Interfaces.ISupportSerializationForComplexObjects
     End Function
     Public Overridable Function CanSerialize(m As PropertyInfo) As Boolean
         Return True
