@@ -190,11 +190,11 @@ Namespace Abstracts
         If _Price = 0 OrElse Amount = 0 Then Return 0
         Select Case e
             Case EnumShareConversionType.By_Shares_or_Lots
-                Return CInt(CDbl(r))
+                Return CInt(r)
             Case EnumShareConversionType.By_Dollar_Amount
                 ' Example: $10,000 at 45 with multiplier 1 is 222.2. Down with Digit 2 gives 200,
                 ' Up gives 300, and Down with Digit 0 gives 222. A zero multiplier throws.
-                r = CDec(CDec(Amount) / (_Price * q.Multiplier))
+                r = CDec(Amount) / (_Price * q.Multiplier)
             Case Else
 
         End Select
@@ -265,7 +265,7 @@ Namespace Abstracts
 
     Public Shared Function CalulateMarketValue(BasePrice As Decimal, qty As Integer, IsShort As Boolean, Multipler As Decimal) As Decimal
         ' Shorts come out negative: 50 × 100 × −1 × 1 = −5000.
-        Return BasePrice * qty * CInt(If(IsShort, -1, 1)) * Multipler
+        Return BasePrice * qty * If(IsShort, -1, 1) * Multipler
     End Function
 
     Public Shared Function GetPrecision(ValueToCompare As Decimal) As Integer

@@ -246,9 +246,7 @@ Public Class SuperSubBaseAbstract
     Public Function Clone() As Object
         ' This returns a new default instance of the same runtime type, not a copy of any values.
         ' The type needs a public parameterless constructor.
-        Dim t As Object = Me.GetType.Assembly.CreateInstance(Me.GetType.FullName)
-
-        Return t
+        Return Me.GetType.Assembly.CreateInstance(Me.GetType.FullName)
 
     End Function
     Public Function CopyUsingXML() As Object
