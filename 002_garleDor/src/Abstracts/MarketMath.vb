@@ -49,15 +49,15 @@ Namespace Abstracts
     ''' interval becomes whole minutes, and zero throws on Mod. Kind is kept.
     ''' </summary>
     Public Shared Function GetIntervalSnapPointByMinute(d As Date, intervalInMinutes As Decimal) As DateTime
-        Dim X As Long = d.Ticks Mod New TimeSpan(0, intervalInMinutes, 0).Ticks
-        Return New Date(d.Ticks - X, d.Kind)
+        Dim Remainder As Long = d.Ticks Mod New TimeSpan(0, intervalInMinutes, 0).Ticks
+        Return New Date(d.Ticks - Remainder, d.Kind)
     End Function
     ''' <summary>
     ''' Same rule in seconds: 10:07:47 with 15 gives 10:07:45.
     ''' </summary>
     Public Shared Function GetIntervalSnapPointBySecound(d As Date, intervalInSeconds As Decimal) As DateTime
-        Dim X As Long = d.Ticks Mod New TimeSpan(0, 0, intervalInSeconds).Ticks
-        Return New Date(d.Ticks - X, d.Kind)
+        Dim Remainder As Long = d.Ticks Mod New TimeSpan(0, 0, intervalInSeconds).Ticks
+        Return New Date(d.Ticks - Remainder, d.Kind)
     End Function
 
     ''' <summary>
@@ -185,16 +185,16 @@ Namespace Abstracts
     ''' unrounded. Dollar amounts become units of price × multiplier and are then rounded by Digit.
     ''' </summary>
     Public Shared Function ConvertShares(q As Quote, f As CommonShared.EnumQuotePriceType, Amount As Integer, e As garleDor.Abstracts.MarketMath.EnumShareConversionType, d As garleDor.Abstracts.MarketMath.EnumShareConversionTypeRoundingDirection, Digit As Integer) As Integer
-        Dim _Price As Decimal = q.GetPriceFromPriceType(f)
+        Dim Price As Decimal = q.GetPriceFromPriceType(f)
         Dim r As Double = Amount
-        If _Price = 0 OrElse Amount = 0 Then Return 0
+        If Price = 0 OrElse Amount = 0 Then Return 0
         Select Case e
             Case EnumShareConversionType.By_Shares_or_Lots
                 Return CInt(r)
             Case EnumShareConversionType.By_Dollar_Amount
                 ' Example: $10,000 at 45 with multiplier 1 is 222.2. Down with Digit 2 gives 200,
                 ' Up gives 300, and Down with Digit 0 gives 222. A zero multiplier throws.
-                r = CDec(Amount) / (_Price * q.Multiplier)
+                r = CDec(Amount) / (Price * q.Multiplier)
             Case Else
 
         End Select
@@ -258,9 +258,9 @@ Namespace Abstracts
         y1 *= yMultiple
         y2 *= yMultiple
 
-        Dim d As Decimal = Math.Abs(x1 - x2)
-        Dim d2 As Decimal = Math.Abs(y1 - y2)
-        Return Math.Sqrt((d ^ 2) + (d2 ^ 2))
+        Dim dx As Decimal = Math.Abs(x1 - x2)
+        Dim dy As Decimal = Math.Abs(y1 - y2)
+        Return Math.Sqrt((dx ^ 2) + (dy ^ 2))
     End Function
 
     Public Shared Function CalulateMarketValue(BasePrice As Decimal, qty As Integer, IsShort As Boolean, Multipler As Decimal) As Decimal
@@ -299,25 +299,25 @@ Namespace Abstracts
         ' A zero start returns 0 rather than dividing. Example: 50 to 55 gives 10. The catch turns
         ' a Decimal overflow into 0.
         If BeginingValue = 0 Then Return 0D
-        Dim _Returnvalue As Decimal = (Value2 - BeginingValue)
+        Dim Result As Decimal = (Value2 - BeginingValue)
         Try
-            _Returnvalue = ((_Returnvalue / BeginingValue) * 100)
+            Result = ((Result / BeginingValue) * 100)
         Catch ex As Exception
-            _Returnvalue = 0D
+            Result = 0D
         End Try
-        Return _Returnvalue
+        Return Result
     End Function
 
     Public Shared Function PercentageChange(BeginingValue As Decimal, Value2 As Decimal) As Decimal
         If BeginingValue = 0 Then Return 0D
-        Dim _Returnvalue As Decimal = (Value2 - BeginingValue)
+        Dim Result As Decimal = (Value2 - BeginingValue)
         Try
-            _Returnvalue = ((_Returnvalue / BeginingValue) * 100)
+            Result = ((Result / BeginingValue) * 100)
         Catch ex As Exception
-            _Returnvalue = 0D
+            Result = 0D
         End Try
         ' Halves go to the even digit, so 12.345 gives 12.34.
-        Return Math.Round(_Returnvalue, 2)
+        Return Math.Round(Result, 2)
     End Function
 
     '1 Share of Stock @ $100
