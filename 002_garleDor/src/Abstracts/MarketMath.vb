@@ -220,7 +220,7 @@ Namespace Abstracts
     Public Shared Function GetTickFactor(e As EnumTickConversionFactor) As Long
         ' There are 10,000 ticks per millisecond, so Seconds gives 10,000,000 and Hours gives
         ' 36,000,000,000, well inside Long.
-        Return 10000L * e
+        Return TimeSpan.TicksPerMillisecond * e
     End Function
 
     ''' <summary>
