@@ -654,8 +654,8 @@ Public NotInheritable Class MarketCondition
                 Dim sResults As String = _ConditionType.ToString.Replace("_", " ")
                 Try
                     If StrategyLinkLocation <> Nothing Then
-                        Dim A As New IO.FileInfo(StrategyLinkLocation)
-                        sResults &= " - [ " & A.Name.Replace(A.Extension, "") & " ]"
+                        Dim LinkFile As New IO.FileInfo(StrategyLinkLocation)
+                        sResults &= " - [ " & LinkFile.Name.Replace(LinkFile.Extension, "") & " ]"
                     End If
                 Catch
 
@@ -1414,12 +1414,12 @@ Public NotInheritable Class MarketCondition
     End Function
 
     Public Function GetRoot() As MarketCondition
-        Dim weekMe As MarketCondition = Me
-        Do Until weekMe Is Nothing
-            If weekMe.Parent Is Nothing Then
-                Return weekMe
+        Dim Current As MarketCondition = Me
+        Do Until Current Is Nothing
+            If Current.Parent Is Nothing Then
+                Return Current
             End If
-            weekMe = weekMe.Parent
+            Current = Current.Parent
         Loop
         Return Nothing
     End Function
@@ -1448,9 +1448,9 @@ Public NotInheritable Class MarketCondition
             Return m
         End If
 
-        For Each owner2 As MarketCondition In m.Items
-            Dim owner As MarketCondition = FindModule(e, owner2)
-            If owner IsNot Nothing Then Return owner
+        For Each owner As MarketCondition In m.Items
+            Dim Found As MarketCondition = FindModule(e, owner)
+            If Found IsNot Nothing Then Return Found
         Next
         Return Nothing
     End Function
@@ -1479,9 +1479,9 @@ Public NotInheritable Class MarketCondition
             Return m
         End If
 
-        For Each owner2 As MarketCondition In m.Items
-            Dim owner As MarketCondition = FindModuleByName(e, owner2, ModuleName)
-            If owner IsNot Nothing Then Return owner
+        For Each owner As MarketCondition In m.Items
+            Dim Found As MarketCondition = FindModuleByName(e, owner, ModuleName)
+            If Found IsNot Nothing Then Return Found
         Next
         Return Nothing
     End Function
@@ -1631,12 +1631,12 @@ Public NotInheritable Class MarketCondition
                 End If
                 If LastModifiedRequirement Then
                     Try
-                        Dim mx As New MarketCondition
-                        mx.LoadFromXMLPart(IO.File.ReadAllText(StrategyLinkLocation))
-                        mx.StrategyLinkModified = Now
-                        TransferStrategyLinkInMemory(CType(mx.Copy, MarketCondition))
-                        Global.A.StrategyCache.Strategies(StrategyLinkLocation) = CType(mx.Copy, MarketCondition)
-                        StrategyLinkModified = mx.StrategyLinkModified
+                        Dim Loaded As New MarketCondition
+                        Loaded.LoadFromXMLPart(IO.File.ReadAllText(StrategyLinkLocation))
+                        Loaded.StrategyLinkModified = Now
+                        TransferStrategyLinkInMemory(CType(Loaded.Copy, MarketCondition))
+                        Global.A.StrategyCache.Strategies(StrategyLinkLocation) = CType(Loaded.Copy, MarketCondition)
+                        StrategyLinkModified = Loaded.StrategyLinkModified
                         UpdateStrategyLinkModifed()
                     Catch
                     End Try
