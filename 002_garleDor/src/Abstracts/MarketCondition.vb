@@ -143,7 +143,6 @@ Public NotInheritable Class MarketCondition
     End Sub
 
     Public Overrides Sub ReIssueGUID()
-        Dim sOld As String = ItemGUID
         MyBase.ReIssueGUID()
         For Each item In Items
             item.ReIssueGUID()
