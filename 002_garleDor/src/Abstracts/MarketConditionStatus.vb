@@ -362,10 +362,10 @@ Public NotInheritable Class NewsSourceNavigation : Inherits BaseAbstract
     End If
     ' Items is typed as BaseAbstract, but every entry must be a NewsSourceNavigation or this cast
     ' throws.
-    For Each Item2 As NewsSourceNavigation In Items
-      Dim IsFound As NewsSourceNavigation = Item2.FindParent(Me, Item)
-      If IsFound IsNot Nothing Then
-        Return IsFound
+    For Each Child As NewsSourceNavigation In Items
+      Dim Found As NewsSourceNavigation = Child.FindParent(Me, Item)
+      If Found IsNot Nothing Then
+        Return Found
       End If
     Next
     Return Nothing
@@ -375,10 +375,10 @@ Public NotInheritable Class NewsSourceNavigation : Inherits BaseAbstract
     If ItemGUID = Item Then
       Return Me
     End If
-    For Each Item2 As NewsSourceNavigation In Items
-      Dim IsFound As NewsSourceNavigation = Item2.Find(Item)
-      If IsFound IsNot Nothing Then
-        Return IsFound
+    For Each Child As NewsSourceNavigation In Items
+      Dim Found As NewsSourceNavigation = Child.Find(Item)
+      If Found IsNot Nothing Then
+        Return Found
       End If
     Next
     Return Nothing
@@ -437,9 +437,9 @@ Public NotInheritable Class NewsSourceNavigation : Inherits BaseAbstract
     Items.Clear()
     Try
       If e.Element("Items") IsNot Nothing Then
-        For Each KeywordNode As XElement In e.Element("Items").Elements()
+        For Each ItemNode As XElement In e.Element("Items").Elements()
           ' Every child element is rebuilt as a NewsSourceNavigation.
-          Items.Add(New NewsSourceNavigation(KeywordNode))
+          Items.Add(New NewsSourceNavigation(ItemNode))
         Next
       End If
     Catch ex As Exception
