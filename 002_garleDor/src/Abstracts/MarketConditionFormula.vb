@@ -34,12 +34,12 @@ Namespace Abstracts
         Public Overrides Function Save() As XElement
             Save = MyBase.Save
 
-            Dim CollectionBase = CreateNewByName("InputAndAddinReference")
+            Dim ItemsNode = CreateNewByName("InputAndAddinReference")
 
             For Each Item In Items
-                CollectionBase.Add(Item.Save)
+                ItemsNode.Add(Item.Save)
             Next
-            Save.Add(CollectionBase)
+            Save.Add(ItemsNode)
         End Function
 
         Public Overrides Sub Load(e As XElement)
@@ -49,11 +49,11 @@ Namespace Abstracts
             ' stays empty.
             Items.Clear()
 
-            Dim CollectionBase As XElement
+            Dim ItemsNode As XElement
 
             If e.Element("InputAndAddinReference") IsNot Nothing Then
-                CollectionBase = e.Element("InputAndAddinReference")
-                For Each Current In CollectionBase.Elements
+                ItemsNode = e.Element("InputAndAddinReference")
+                For Each Current In ItemsNode.Elements
                     Items.Add(New Addin.InputAndAddinReference(Current))
                 Next
             End If
@@ -71,9 +71,9 @@ Namespace Abstracts
                 Errors.Add("Formula is empty.")
             Else
                 If Items.Count > 0 Then
-                    Items.ForEach(Sub(A)
-                                      If Not A.IsValidForFormulaUse Then
-                                          Errors.Add(A.Errors)
+                    Items.ForEach(Sub(r)
+                                      If Not r.IsValidForFormulaUse Then
+                                          Errors.Add(r.Errors)
                                       End If
                                   End Sub)
                 End If
