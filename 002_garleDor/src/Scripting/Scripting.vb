@@ -225,7 +225,7 @@ Namespace Scripting
 
             End With
             Try
-                Dim Compiler As New A.RD()
+                Dim Compiler As New A.ScriptCompiler()
 
                 r = Compiler.CompileAssemblyFromSource(s.CodeType, ProviderOptions, oP, s.FinalExecutedCode)
                 ' A syntax check always compiles fresh and returns before the cache is written, so

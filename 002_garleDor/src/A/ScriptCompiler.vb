@@ -5,7 +5,7 @@ Namespace Global.A
     ''' <summary>
     ''' Compiles script source with the CodeDom provider of its language.
     ''' </summary>
-    Friend NotInheritable Class RD
+    Friend NotInheritable Class ScriptCompiler
 
         Public Function CompileAssemblyFromSource(ByVal t As ScriptBase.EnumScriptingCodeType,
                                                   ByVal ProviderOptions As Dictionary(Of String, String),
