@@ -3,10 +3,10 @@ Namespace Global.A
     ''' <summary>
     ''' Defines a two part ID class
     ''' </summary>
-    ''' <typeparam name="T"></typeparam>
+    ''' <typeparam name="TValue"></typeparam>
     <System.Diagnostics.DebuggerDisplay("Value={Value}, Occurrence={Occurrence}")>
-    Friend NotInheritable Class ID(Of T, B)
-        Implements IEquatable(Of ID(Of T, B))
+    Friend NotInheritable Class ID(Of TValue, TOccurrence)
+        Implements IEquatable(Of ID(Of TValue, TOccurrence))
 
 #Region "Constructors"
 
@@ -15,7 +15,7 @@ Namespace Global.A
         ''' </summary>
         ''' <param name="Value">The value.</param>
         ''' <param name="Occurrence">The occurence position.</param>
-        Sub New(Value As T, Occurrence As B)
+        Sub New(Value As TValue, Occurrence As TOccurrence)
             Me._Value = Value
             Me._Occurrence = Occurrence
         End Sub
@@ -28,27 +28,27 @@ Namespace Global.A
         ''' Both parts are ReadOnly, so the hash cannot change while an ID is used as a dictionary
         ''' key.
         ''' </summary>
-        Private ReadOnly _Value As T
+        Private ReadOnly _Value As TValue
         ''' <summary>
         ''' Gets the value.
         ''' </summary>
         ''' <value>
         ''' The value.
         ''' </value>
-        Public ReadOnly Property Value As T
+        Public ReadOnly Property Value As TValue
             Get
                 Return Me._Value
             End Get
         End Property
 
-        Private ReadOnly _Occurrence As B
+        Private ReadOnly _Occurrence As TOccurrence
         ''' <summary>
         ''' Gets the occurrence.
         ''' </summary>
         ''' <value>
         ''' The occurrence.
         ''' </value>
-        Public ReadOnly Property Occurrence As B
+        Public ReadOnly Property Occurrence As TOccurrence
             Get
                 Return Me._Occurrence
             End Get
@@ -83,11 +83,11 @@ Namespace Global.A
             Return CInt((hashCode * -1521134295 + If(Me._Occurrence IsNot Nothing, Me._Occurrence.GetHashCode(), 0)) And &H7FFFFFFFL)
         End Function
 
-        Public Overloads Function Equals(val As ID(Of T, B)) As Boolean Implements IEquatable(Of ID(Of T, B)).Equals
+        Public Overloads Function Equals(val As ID(Of TValue, TOccurrence)) As Boolean Implements IEquatable(Of ID(Of TValue, TOccurrence)).Equals
 
             If val Is Nothing Then Return False
 
-            ' Boxing to Object lets the Nothing checks compile for any T. A value type never boxes
+            ' Boxing to Object lets the Nothing checks compile for any TValue or TOccurrence. A value type never boxes
             ' to Nothing, so it always takes the Equals branch.
             Dim a As Object = Me._Value
             Dim b As Object = val._Value
@@ -115,7 +115,7 @@ Namespace Global.A
         Public Overrides Function Equals(obj As Object) As Boolean
             ' Anything that is not an ID with the same type arguments casts to Nothing and
             ' compares unequal.
-            Return Me.Equals(TryCast(obj, ID(Of T, B)))
+            Return Me.Equals(TryCast(obj, ID(Of TValue, TOccurrence)))
         End Function
 
 #End Region
