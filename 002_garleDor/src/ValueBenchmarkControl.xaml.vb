@@ -61,12 +61,12 @@ Partial Public NotInheritable Class ValueBenchmarkControl
 
 	End Sub
 
-	Private Shared Function OnValueBenchmarkPropertyChanged(A As System.Windows.DependencyObject, B As Object) As Object
-		CType(A, ValueBenchmarkControl).propertyChangedCallback(A, B)
+	Private Shared Function OnValueBenchmarkPropertyChanged(d As System.Windows.DependencyObject, e As Object) As Object
+		CType(d, ValueBenchmarkControl).propertyChangedCallback(d, e)
 	End Function
 
-	Private Sub propertyChangedCallback(A As System.Windows.DependencyObject, B As DependencyPropertyChangedEventArgs)
-		_ValueBenchmark = CType(B.NewValue, ValueBenchmark)
+	Private Sub propertyChangedCallback(d As System.Windows.DependencyObject, e As DependencyPropertyChangedEventArgs)
+		_ValueBenchmark = CType(e.NewValue, ValueBenchmark)
 	End Sub
 
 	<Bindable(True)>
