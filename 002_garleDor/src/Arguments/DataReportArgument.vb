@@ -72,15 +72,15 @@ Namespace Arguments
                 oTable.Columns.Add("Name")
                 oTable.Columns.Add("Value")
                 For Each o As KeyValuePair(Of String, String) In Me.Data
-                    Dim s As DataRow = oTable.NewRow()
+                    Dim row As DataRow = oTable.NewRow()
                     ' Errors from filling cells are swallowed. The row is still added, possibly
                     ' with empty cells.
                     Try
-                        s(0) = o.Key
-                        s(1) = o.Value
+                        row(0) = o.Key
+                        row(1) = o.Value
                     Catch ex As Exception
                     End Try
-                    oTable.Rows.Add(s)
+                    oTable.Rows.Add(row)
                 Next
 
 

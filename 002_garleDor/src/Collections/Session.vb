@@ -39,7 +39,7 @@ Namespace Collections
         ''' </summary>
         Public Overrides Function Save() As XElement
             Dim xn = MyBase.Save
-            Dim xn1 As XElement = garleDor.Abstracts.SuperSubBaseAbstract.CreateNewByName("Items")
+            Dim itemsElement As XElement = garleDor.Abstracts.SuperSubBaseAbstract.CreateNewByName("Items")
 
             Dim x As System.Xml.Linq.XElement
             For Each kvp In Me.InnerList
@@ -48,10 +48,10 @@ Namespace Collections
                 ' Values are stored as text, so after Load every value comes back as a String
                 ' whatever its original type.
                 garleDor.Abstracts.SuperSubBaseAbstract.SaveAttributeShared(x, "Value", CStr(kvp.Value))
-                xn1.Add(x)
+                itemsElement.Add(x)
             Next
             ' An empty session writes no Items element, and Load then leaves it empty.
-            If xn1.Elements.Any Then xn.Add(xn1)
+            If itemsElement.Elements.Any Then xn.Add(itemsElement)
 
             Return xn
         End Function
