@@ -107,7 +107,7 @@ Public NotInheritable Class StrategyUtilityOrderCancelCommands : Inherits Addin.
             ' attribute also leaves the list unchanged.
             If str <> Nothing Then
                 ' Empty entries are kept, so "A1,,B2" gives three items.
-                ListOfOrderIDsToCancel = CType(str.Split(","c), IEnumerable(Of String)).ToList
+                ListOfOrderIDsToCancel = str.Split(","c).ToList
             End If
         End If
     End Sub
